@@ -12,8 +12,7 @@ Imports FENDEVEXKey
 Imports FENDEVEXLocator
 Imports FENDEVEXExceptionHandler
 
-<System.Runtime.InteropServices.Guid("CE34CA53-E001-4384-B34A-9CECDB927264"), _
-Microsoft.VisualBasic.ComClass("CE34CA53-E001-4384-B34A-9CECDB927264", _
+<Microsoft.VisualBasic.ComClass("CE34CA53-E001-4384-B34A-9CECDB927264", _
 "F1E72465-DF77-4F7B-BF02-06A6AB8FEFF9", "7EEC81EB-A675-4CCA-AE11-9BC902B789D7"), _
 System.Runtime.InteropServices.ProgId("LorleDex.DetailFramePropertyPage")> _
 Partial Public Class DetailFramePropertyPage
@@ -70,13 +69,50 @@ Partial Public Class DetailFramePropertyPage
     Private m_pageSite As ESRI.ArcGIS.Framework.IComPropertyPageSite
     Private m_bInitializing As Boolean = True
     Private m_pageTitle As String
-    Private m_pDataFrames As ESRI.ArcGIS.esriSystem.ISet
-    Private m_pDetailLayers As ESRI.ArcGIS.esriSystem.ISet
+    Private m_pDataFrames As Collection
+    Private m_pDetailLayers As Collection
 
 
     Private m_pMapSeriesManager As FENDEVEXMapSeries.MapSeriesManager
     Private m_pExpressionBuilder As FENDEVEXExpressions.ExpressionEditor
-    Private m_pTmpTitleFontSymbol As ESRI.ArcGIS.Display.IFontDisp
+    Private m_pTmpTitleFontSymbol As ESRI.ArcGIS.Display.ISimpleTextSymbol
+
+    'Working copies of the detail frame properties, named as in LorleDexManager
+    Private m_sDataFrameName As String
+    Private m_sLayerName As String
+    Private m_lSelectionOption As Integer
+    Private m_dDetailHeight As Double
+    Private m_dDetailWidth As Double
+    Private m_dDetailMarginTop As Double
+    Private m_dDetailMarginBottom As Double
+    Private m_dDetailMarginLeft As Double
+    Private m_dDetailMarginRight As Double
+    Private m_lScaleOption As Integer
+    Private m_sScaleMarginType As String
+    Private m_dScaleMarginDistance As Double
+    Private m_dScaleFixedScale As Double
+    Private m_dScaleRounding As Double
+    Private m_dScaleMinimum As Double
+    Private m_dScaleMaximum As Double
+    Private m_lLayersOption As Integer
+    Private m_pSelectedLayers As ESRI.ArcGIS.esriSystem.IPropertySet
+    Private m_bTurnOnLayers As Boolean
+    Private m_iNewLayerOption As Boolean
+    Private m_bAddTitle As Boolean
+    Private m_sTitleExpression As String
+    Private m_pTitleFontSymbol As ESRI.ArcGIS.Display.ISimpleTextSymbol
+    Private m_lTitlePositionOption As Object
+    Private m_dTitleOffset As Double
+    Private m_dTitleRotation As Double
+    Private m_lDetailOrderOption As Double
+    Private m_bDetailOrderAcrossFirst As Boolean
+    Private m_bAllowFrameExpansion As Boolean
+    Private m_bCanDrawDetailFrame As Boolean
+    Private m_bValidDataFrame As Boolean
+    Private m_bValidLayer As Boolean
+    Private m_bValidSizing As Boolean
+    Private m_pDataFrame As ESRI.ArcGIS.Carto.IMapFrame
+    Private m_pMapSeriesFrames As Collection
 
 #End Region
 

@@ -1,4 +1,3 @@
-<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class DetailFramePropertyPage
 #Region "Windows Form Designer generated code "
 

@@ -628,4 +628,31 @@ Partial Module General_Functions
         Next lCount
     End Function
 
+    ''' <summary>
+    ''' Maps a width×height area one to one onto the device context, at the context's resolution.
+    ''' Where gdi32 has no GetDeviceCaps (under Mono it maps to libgdiplus), the screen's resolution
+    ''' is taken instead.
+    ''' </summary>
+    Public Function CreateTransFromDC(ByVal hDC As Integer, ByVal lWidth As Integer, ByVal lHeight As Integer) As IDisplayTransformation
+        Const LOGPIXELSX As Integer = 88
+        Dim pEnv As IEnvelope = New Envelope
+        pEnv.PutCoords(0, 0, lWidth, lHeight)
+        Dim deviceRect As tagRECT
+        deviceRect.right = lWidth
+        deviceRect.bottom = lHeight
+
+        Dim pDispTrans As IDisplayTransformation = New DisplayTransformation
+        pDispTrans.VisibleBounds = pEnv
+        pDispTrans.Bounds = pEnv
+        pDispTrans.DeviceFrame = deviceRect
+        Try
+            pDispTrans.Resolution = GetDeviceCaps(hDC, LOGPIXELSX)
+        Catch ex As Exception When TypeOf ex Is EntryPointNotFoundException Or TypeOf ex Is DllNotFoundException
+            Using g As Graphics = Graphics.FromHwnd(IntPtr.Zero)
+                pDispTrans.Resolution = g.DpiX
+            End Using
+        End Try
+        Return pDispTrans
+    End Function
+
 End Module

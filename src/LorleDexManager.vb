@@ -1820,7 +1820,7 @@ ErrorHandler:
 
         'CANNOT USE FOR EACH SINCE LAYERS ARE BEING DELETED. ERROR WHEN INCORRECT NUMBER OF LAYERS
 
-        Dim i, pMap As IMap
+        Dim i As Object, pMap As IMap
         pMap = pMapframe.Map
         With pMap
             For i = 0 To .LayerCount - 1
@@ -1852,7 +1852,7 @@ ErrorHandler:
         Dim TempGroupLayer As ILayer
         Dim pTmpCollection As New Collection
 
-        Dim i, pCLayer As ICompositeLayer
+        Dim i As Object, pCLayer As ICompositeLayer
         With pLayer
             pCLayer = pLayer
             For i = 0 To pCLayer.Count - 1
