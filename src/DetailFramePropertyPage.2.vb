@@ -211,8 +211,7 @@ Partial Public Class DetailFramePropertyPage
                         Dim pApp As ESRI.ArcGIS.Framework.IApplication
                         ' AppRef yields the running application, so this works only inside the
                         ' host process.
-                        Dim t As Type = System.Type.GetTypeFromProgID("esriFramework.AppRef")
-                        obj = System.Activator.CreateInstance(t)
+                        obj = CreateObject("esriFramework.AppRef")
                         pApp = obj
                         Dim pID As ESRI.ArcGIS.esriSystem.IUID
                         pID = New ESRI.ArcGIS.esriSystem.UID

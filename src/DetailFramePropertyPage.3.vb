@@ -132,8 +132,7 @@ Partial Public Class DetailFramePropertyPage
         Dim pTmpApp As IApplication
         Dim obj As Object
 
-        Dim objAppRefType As System.Type = Type.GetTypeFromProgID("esriFramework.AppRef")
-        obj = Activator.CreateInstance(objAppRefType)
+        obj = CreateObject("esriFramework.AppRef")
         pTmpApp = CType(obj, IApplication)
 
         Dim pMxDoc As IMxDocument

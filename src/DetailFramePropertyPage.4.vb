@@ -292,7 +292,7 @@ Partial Public Class DetailFramePropertyPage
 #End Region
 
 #Region "Control Events"
-    Private Sub cmbDataFrame_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub cmbDataFrame_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmbDataFrame.SelectedIndexChanged
         ' Skipped while the page is filling its controls, so loading values does not trigger the
         ' cascade of clearing and repopulating below.
         If Me.m_bInitializing Then Exit Sub
@@ -369,7 +369,7 @@ Partial Public Class DetailFramePropertyPage
         UpdateProperties()
 
     End Sub
-    Private Sub cmbIndexLayer_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub cmbIndexLayer_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmbDetailLayer.SelectedIndexChanged
         If m_bInitializing Then Exit Sub
 
         ' The name is stored even when it is "<None>", so a later data-frame change can compare
@@ -405,7 +405,7 @@ Partial Public Class DetailFramePropertyPage
     ''' Like every handler here, this returns early during initialization, so filling controls from
     ''' stored settings does not call UpdateProperties with half-loaded values.
     ''' </summary>
-    Private Sub cmbSelectionOptions_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub cmbSelectionOptions_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmbSelectionOptions.SelectedIndexChanged
         If Me.m_bInitializing Then Exit Sub
         UpdateProperties()
     End Sub
@@ -449,117 +449,117 @@ Partial Public Class DetailFramePropertyPage
     End Sub
 
 
-    Private Sub txtDetailHeight_TextChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub txtDetailHeight_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles txtDetailHeight.TextChanged
         If m_bInitializing Then Exit Sub
         UpdateProperties()
     End Sub
 
-    Private Sub txtDetailWidth_TextChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub txtDetailWidth_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles txtDetailWidth.TextChanged
         If m_bInitializing Then Exit Sub
         UpdateProperties()
     End Sub
 
-    Private Sub txtTopMargin_TextChanged_1(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub txtTopMargin_TextChanged_1(ByVal sender As Object, ByVal e As EventArgs) Handles txtTopMargin.TextChanged
         If m_bInitializing Then Exit Sub
         UpdateProperties()
     End Sub
 
-    Private Sub txtBottomMargin_TextChanged_1(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub txtBottomMargin_TextChanged_1(ByVal sender As Object, ByVal e As EventArgs) Handles txtBottomMargin.TextChanged
         If m_bInitializing Then Exit Sub
         UpdateProperties()
     End Sub
 
-    Private Sub txtLeftMargin_TextChanged_1(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub txtLeftMargin_TextChanged_1(ByVal sender As Object, ByVal e As EventArgs) Handles txtLeftMargin.TextChanged
         If m_bInitializing Then Exit Sub
         UpdateProperties()
     End Sub
 
-    Private Sub txtRightMargin_TextChanged_1(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub txtRightMargin_TextChanged_1(ByVal sender As Object, ByVal e As EventArgs) Handles txtRightMargin.TextChanged
         If m_bInitializing Then Exit Sub
         UpdateProperties()
     End Sub
 
-    Private Sub cmbDetailOrder_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub cmbDetailOrder_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles cmbDetailOrder.SelectedIndexChanged
         If m_bInitializing Then Exit Sub
         UpdateProperties()
     End Sub
 
-    Private Sub optDetailOrderAcross_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub optDetailOrderAcross_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles optDetailOrderAcross.CheckedChanged
         If m_bInitializing Then Exit Sub
         UpdateProperties()
     End Sub
 
-    Private Sub optDetailOrderUp_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub optDetailOrderUp_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles optDetailOrderUp.CheckedChanged
         If m_bInitializing Then Exit Sub
         UpdateProperties()
     End Sub
 
-    Private Sub optExtentAutomatic_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub optExtentAutomatic_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles optExtentAutomatic.CheckedChanged
         If m_bInitializing Then Exit Sub
         UpdateProperties()
     End Sub
 
-    Private Sub OptExtentFixed_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OptExtentFixed_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles OptExtentFixed.CheckedChanged
         If m_bInitializing Then Exit Sub
         UpdateProperties()
     End Sub
 
-    Private Sub txtMarginDistance_TextChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub txtMarginDistance_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles txtMarginDistance.TextChanged
         If m_bInitializing Then Exit Sub
         UpdateProperties()
     End Sub
  
-    Private Sub cmbMarginType_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub cmbMarginType_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles cmbMarginType.SelectedIndexChanged
         If m_bInitializing Then Exit Sub
         UpdateProperties()
     End Sub
  
-    Private Sub txtRounding_TextChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub txtRounding_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles txtRounding.TextChanged
         If m_bInitializing Then Exit Sub
         UpdateProperties()
     End Sub
 
-    Private Sub txtFixedScale_TextChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub txtFixedScale_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles txtFixedScale.TextChanged
         If m_bInitializing Then Exit Sub
         UpdateProperties()
     End Sub
 
-    Private Sub optUseAllLayers_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub optUseAllLayers_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles optUseAllLayers.CheckedChanged
         If m_bInitializing Then Exit Sub
         UpdateProperties()
     End Sub
 
-    Private Sub optUseSelectedLayers_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub optUseSelectedLayers_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles optUseSelectedLayers.CheckedChanged
         If m_bInitializing Then Exit Sub
         UpdateProperties()
     End Sub
 
-    Private Sub tvwLayers_AfterCheck(ByVal sender As Object, ByVal e As TreeViewEventArgs)
+    Private Sub tvwLayers_AfterCheck(ByVal sender As Object, ByVal e As TreeViewEventArgs) Handles tvwLayers.AfterCheck
         If m_bInitializing Then Exit Sub
         UpdateProperties()
     End Sub
 
-    Private Sub chkTurnLayersOn_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub chkTurnLayersOn_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles chkTurnLayersOn.CheckedChanged
         If m_bInitializing Then Exit Sub
         UpdateProperties()
     End Sub
 
-    Private Sub optNewLayersIgnore_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub optNewLayersIgnore_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles optNewLayersIgnore.CheckedChanged
         If m_bInitializing Then Exit Sub
         UpdateProperties()
     End Sub
 
-    Private Sub optNewLayersOff_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub optNewLayersOff_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles optNewLayersOff.CheckedChanged
         If m_bInitializing Then Exit Sub
         UpdateProperties()
     End Sub
 
-    Private Sub optNewLayersOn_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub optNewLayersOn_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles optNewLayersOn.CheckedChanged
         If m_bInitializing Then Exit Sub
         UpdateProperties()
     End Sub
 
-    Private Sub chkTitleDetail_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub chkTitleDetail_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles chkTitleDetail.CheckedChanged
         If m_bInitializing Then Exit Sub
         UpdateProperties()
     End Sub
@@ -568,59 +568,59 @@ Partial Public Class DetailFramePropertyPage
     ''' Clicking the text opens the same editor as the button, and only when the button is enabled,
     ''' so disabling the button also blocks this route.
     ''' </summary>
-    Private Sub txtTitleText_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub txtTitleText_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles txtTitleText.MouseClick
         If cmdTitleText.Enabled = True Then
             cmdTitleText_Click(cmdTitleText, New System.EventArgs())
         End If
     End Sub
 
-    Private Sub txtTitleText_TextChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub txtTitleText_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles txtTitleText.TextChanged
         If m_bInitializing Then Exit Sub
         UpdateProperties()
     End Sub
 
-    Private Sub picTitleSymbol_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub picTitleSymbol_Click(ByVal sender As Object, ByVal e As EventArgs) Handles picTitleSymbol.Click
         If cmdTitleProps.Enabled Then
             cmdTitleProps_Click(cmdTitleProps, New System.EventArgs())
         End If
     End Sub
 
-    Private Sub optTitleTop_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub optTitleTop_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles optTitleTop.CheckedChanged
         If m_bInitializing Then Exit Sub
         UpdateProperties()
     End Sub
 
-    Private Sub optTitleBottom_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub optTitleBottom_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles optTitleBottom.CheckedChanged
         If m_bInitializing Then Exit Sub
         UpdateProperties()
     End Sub
 
-    Private Sub optTitleLeft_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub optTitleLeft_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles optTitleLeft.CheckedChanged
         If m_bInitializing Then Exit Sub
         UpdateProperties()
     End Sub
 
-    Private Sub optTitleRight_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub optTitleRight_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles optTitleRight.CheckedChanged
         If m_bInitializing Then Exit Sub
         UpdateProperties()
     End Sub
 
-    Private Sub txtTitleDistance_TextChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub txtTitleDistance_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles txtTitleDistance.TextChanged
         If m_bInitializing Then Exit Sub
         UpdateProperties()
     End Sub
 
-    Private Sub txtTitleRotation_ValueChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub txtTitleRotation_ValueChanged(ByVal sender As Object, ByVal e As EventArgs) Handles txtTitleRotation.ValueChanged
         If m_bInitializing Then Exit Sub
         UpdateProperties()
     End Sub
 
-    Private Sub chkAllowFrameExpansion_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub chkAllowFrameExpansion_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles chkAllowFrameExpansion.CheckedChanged
         If m_bInitializing Then Exit Sub
         UpdateProperties()
     End Sub
 
-    Private Sub cmdTitleProps_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub cmdTitleProps_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdTitleProps.Click
         SSTabDetailFrameProperties.Focus()
 
         ' There is nothing to edit until a title symbol has been loaded.

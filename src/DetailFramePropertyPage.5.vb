@@ -10,7 +10,7 @@ Partial Public Class DetailFramePropertyPage
     Inherits System.Windows.Forms.UserControl
     Implements IComPropertyPage
 
-    Private Sub cmdTitleText_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cmdTitleText_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdTitleText.Click
         SSTabDetailFrameProperties.Focus()
         Dim pFeatureClass As IFeatureClass
         Dim pDisplayTable As IDisplayTable
@@ -58,7 +58,7 @@ Partial Public Class DetailFramePropertyPage
     End Sub
 
     
-    Private Sub BtnSelectAll_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub BtnSelectAll_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnSelectAll.Click
         Dim i As Object
         Dim colNode As Collection
         colNode = MakeNodeCollection(tvwLayers.Nodes)
@@ -73,7 +73,7 @@ Partial Public Class DetailFramePropertyPage
         UpdateProperties()
 
     End Sub
-    Private Sub BtnSelectNone_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub BtnSelectNone_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnSelectNone.Click
 
         Dim i As Object
         Dim colNode As Collection
@@ -87,7 +87,7 @@ Partial Public Class DetailFramePropertyPage
         UpdateProperties()
 
     End Sub
-    Private Sub BtnSelectCurrent_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub BtnSelectCurrent_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnSelectCurrent.Click
         Dim i As Object
         Dim LoopNode As System.Windows.Forms.TreeNode
         Dim TempNode As System.Windows.Forms.TreeNode

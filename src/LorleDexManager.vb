@@ -162,8 +162,7 @@ Public Class LorleDexManager
             Dim pAppObj As System.Type
             ' The AppRef ProgID returns the running ArcMap application, so this works only
             ' inside the ArcMap process.
-            pAppObj = System.Type.GetTypeFromProgID("esriFramework.AppRef")
-            pAppRef = System.Activator.CreateInstance(pAppObj)
+            pAppRef = CreateObject("esriFramework.AppRef")
             Dim pApplication As IApplication
             pApplication = pAppRef
 
@@ -417,8 +416,7 @@ Public Class LorleDexManager
         'Get current application
         Dim pAppRef As Object
         Dim pAppObj As System.Type
-        pAppObj = System.Type.GetTypeFromProgID("esriFramework.AppRef")
-        pAppRef = System.Activator.CreateInstance(pAppObj)
+        pAppRef = CreateObject("esriFramework.AppRef")
         Dim pApplication As IApplication
         pApplication = pAppRef
 
@@ -1227,8 +1225,7 @@ ErrorHandler:
         'Get current application
         Dim pAppRef As Object
         Dim pAppObj As System.Type
-        pAppObj = System.Type.GetTypeFromProgID("esriFramework.AppRef")
-        pAppRef = System.Activator.CreateInstance(pAppObj)
+        pAppRef = CreateObject("esriFramework.AppRef")
         Dim pApplication As IApplication
         pApplication = pAppRef
 

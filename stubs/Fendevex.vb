@@ -234,3 +234,35 @@ Namespace FENDEVEXLicensing
     End Module
 
 End Namespace
+
+Namespace FENDEVEXLayoutsCmds
+
+    ''' <summary>
+    ''' The layout refresh command: redraws every detail frame group of the running document's
+    ''' layout through the LorleDex manager.
+    ''' </summary>
+    <System.Runtime.InteropServices.ProgId("FENDEVEXLayoutsCmds.RefreshLayout")> _
+    Public Class RefreshLayout
+        Implements ESRI.ArcGIS.Framework.ICommandItem
+
+        Public Sub Execute() Implements ESRI.ArcGIS.Framework.ICommandItem.Execute
+            Dim pApp As ESRI.ArcGIS.Framework.IApplication = CreateObject("esriFramework.AppRef")
+            Dim pContainer As IGraphicsContainer = DirectCast(pApp.Document, ESRI.ArcGIS.ArcMapUI.IMxDocument).PageLayout
+            Dim groups As New List(Of IGroupElement)
+            pContainer.Reset()
+            Dim pElement As IElement = pContainer.Next()
+            Do Until pElement Is Nothing
+                If TypeOf pElement Is IGroupElement Then groups.Add(pElement)
+                pElement = pContainer.Next()
+            Loop
+            For Each pGroup As IGroupElement In groups
+                Dim pManager As Object = CreateObject("LorleDex.LorleDexManager")
+                If pManager.IsDetailFrameElement(pGroup) Then
+                    pManager.SetDetailFrame(pGroup)
+                    pManager.RefreshDetailFrame()
+                End If
+            Next
+        End Sub
+    End Class
+
+End Namespace
