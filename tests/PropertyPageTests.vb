@@ -118,6 +118,41 @@ Public Class PropertyPageTests
     End Sub
 
     <Fact>
+    Public Sub EditsOnEveryTabReachTheElementOnApply()
+        Dim host As New Host
+        Using page As DetailFramePropertyPage = host.OpenPage()
+            page.cmbSelectionOptions.SelectedIndex = 1
+            page.cmbDetailOrder.SelectedIndex = 3
+            page.optDetailOrderUp.Checked = True
+            page.OptExtentFixed.Checked = True
+            page.txtFixedScale.Text = "5000"
+            page.cmbMarginType.SelectedIndex = 1
+            page.txtBottomMargin.Text = "0.3"
+            page.optUseSelectedLayers.Checked = True
+            page.chkTurnLayersOn.Checked = True
+            page.optNewLayersOff.Checked = True
+            page.optTitleLeft.Checked = True
+            DirectCast(page.Controls.Find("txtTitleRotation", True)(0), NumericUpDown).Value = 45
+            page.chkAllowFrameExpansion.Checked = True
+            page.Apply()
+        End Using
+        Dim pStored As IPropertySet = host.Stored
+        Assert.Equal(1, pStored.GetProperty("SelectionOption"))
+        Assert.Equal(3.0, pStored.GetProperty("DetailOrderOption"))
+        Assert.False(pStored.GetProperty("DetailOrderAcrossFirst"))
+        Assert.Equal(1, pStored.GetProperty("ScaleOption"))
+        Assert.Equal(5000.0, pStored.GetProperty("ScaleFixedScale"))
+        Assert.Equal("Map Units", pStored.GetProperty("ScaleMarginType"))
+        Assert.Equal(0.3, pStored.GetProperty("DetailMarginBottom"))
+        Assert.Equal(1, pStored.GetProperty("LayersOption"))
+        Assert.True(pStored.GetProperty("TurnOnLayers"))
+        Assert.True(pStored.GetProperty("NewLayerOption"))
+        Assert.Equal(2, pStored.GetProperty("TitlePositionOption"))
+        Assert.Equal(45.0, pStored.GetProperty("TitleRotation"))
+        Assert.True(pStored.GetProperty("AllowFrameExpansion"))
+    End Sub
+
+    <Fact>
     Public Sub UpdatePropertiesFallsBackWhereTheTextIsNoNumber()
         Dim host As New Host
         Using page As DetailFramePropertyPage = host.OpenPage()
@@ -253,6 +288,9 @@ Public Class PropertyPageTests
         Dim host As New Host
         Dim page As DetailFramePropertyPage = host.OpenPage()
         Assert.Equal("Detail Frame", page.Title)
+        page.Priority = 5
+        Assert.Equal(0, page.Priority)
+        Assert.Equal(String.Empty, page.HelpFile)
         page.txtDetailHeight.Text = "3"
         page.Cancel()
         Assert.False(page.IsPageDirty)
