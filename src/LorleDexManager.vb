@@ -350,9 +350,9 @@ Public Class LorleDexManager
             pElement = m_pDetailFrame.Element(i)
             pElementProps = pElement
             sName = pElementProps.Name
-            ' Only elements named exactly DETAILMAP or MAPTITLE are removed. All others stay
-            ' in the group.
-            If sName = "DETAILMAP" Or sName = "MAPTITLE" Then pTmpCollection.Add(pElement)
+            ' Only the detail maps and titles that DrawPage names "<data frame>_Detail<n>" and
+            ' "DETIAL_TITLE" are removed. All others stay in the group.
+            If sName Like "*_Detail#*" Or sName = "DETIAL_TITLE" Then pTmpCollection.Add(pElement)
         Next i
 
         'Delete all elements in temp collection

@@ -3,6 +3,8 @@ Imports ESRI.ArcGIS.ArcMapUI
 Imports ESRI.ArcGIS.Framework
 Imports ESRI.ArcGIS.Geodatabase
 
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' Plays the host for a test: a layout with the data frame "Main" (page box (1,5)-(7,10), map
 ''' extent (0,0)-(1000,800)), its polygon layer "Parcels" with four squares, a hidden layer
@@ -87,6 +89,30 @@ Public Class Host
     Public Function DetailNames() As String()
         Return Enumerable.Range(0, DetailFrame.ElementCount).Select(Function(i) DirectCast(DetailFrame.Element(i), IElementProperties).Name).ToArray()
     End Function
+
+    ''' <summary>Sets the stored settings given as name, value pairs, then draws through the manager.</summary>
+    Public Sub Draw(ByVal ParamArray settings As Object())
+        For i As Integer = 0 To settings.Length - 1 Step 2
+            Stored.SetProperty(settings(i), settings(i + 1))
+        Next
+        Manager.SetDetailFrame(DetailFrame)
+        Manager.RefreshDetailFrame()
+    End Sub
+
+    Public Function Details() As MapFrame()
+        Return Enumerable.Range(0, DetailFrame.ElementCount).Select(Function(i) DetailFrame.Element(i)).OfType(Of MapFrame)().ToArray()
+    End Function
+
+    Public Function Titles() As TextElement()
+        Return Enumerable.Range(0, DetailFrame.ElementCount).Select(Function(i) DetailFrame.Element(i)).OfType(Of TextElement)().ToArray()
+    End Function
+
+    ''' <summary>Gives a layer the unique ID that the page gives it.</summary>
+    Public Shared Sub Tag(ByVal pLayer As ILayerExtensions, ByVal sID As String)
+        Dim pID As IPropertySet = New PropertySet
+        pID.SetProperty("SelriNexUniqueID", sID)
+        pLayer.AddExtension(pID)
+    End Sub
 
     ''' <summary>Raises a control's Click the way a user's click does, also where it is disabled.</summary>
     Public Shared Sub Click(ByVal control As Control)
