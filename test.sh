@@ -1,10 +1,13 @@
 #!/usr/bin/env bash
-# Builds LorleDex with its stand-ins, tests and example, then runs the tests under Mono on a
-# virtual display.
+# Builds LorleDex with its stand-ins, tests and example, then runs the example and the tests
+# under Mono on a virtual display.
 set -eo pipefail
 cd "$(dirname "$0")"
 dotnet build LorleDex.slnx -nologo -v q
 packages=$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')
+# The start: the example opens the page on the sample's detail frame and refreshes the layout.
+timeout 120 xvfb-run -a mono example/bin/Debug/net48/Example.exe example/sample.txt "Refresh Layout" Cancel \
+    | tee /dev/stderr | grep -q '"Green"'
 out=$(mktemp)
 status=0
 timeout 1200 xvfb-run -a mono "$packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" \
