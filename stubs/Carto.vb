@@ -285,17 +285,20 @@ Namespace ESRI.ArcGIS.Carto
         Inherits ElementBase
         Implements IEnumElement
 
-        Public ReadOnly Elements As New List(Of IElement)
-        Private m_position As Integer
+        Private ReadOnly m_elements As New ItemCursor(Of IElement)
+
+        Public ReadOnly Property Elements As List(Of IElement)
+            Get
+                Return m_elements.Items
+            End Get
+        End Property
 
         Public Sub Reset() Implements IEnumElement.Reset
-            m_position = 0
+            m_elements.Reset()
         End Sub
 
         Public Function [Next]() As IElement Implements IEnumElement.Next
-            If m_position >= Elements.Count Then Return Nothing
-            m_position += 1
-            Return Elements(m_position - 1)
+            Return m_elements.Next()
         End Function
     End Class
 
@@ -395,8 +398,8 @@ Namespace ESRI.ArcGIS.Carto
         Implements IPageLayout, IGraphicsContainer, IActiveView
 
         Private ReadOnly m_page As New Page
-        Private ReadOnly m_elements As New List(Of IElement)
-        Private m_position As Integer
+        Private ReadOnly m_cursor As New ItemCursor(Of IElement)
+        Private ReadOnly m_elements As List(Of IElement) = m_cursor.Items
         Private ReadOnly m_display As IScreenDisplay
 
         Public Sub New()
@@ -424,13 +427,11 @@ Namespace ESRI.ArcGIS.Carto
         End Property
 
         Public Sub Reset() Implements IGraphicsContainer.Reset
-            m_position = 0
+            m_cursor.Reset()
         End Sub
 
         Public Function [Next]() As IElement Implements IGraphicsContainer.Next
-            If m_position >= m_elements.Count Then Return Nothing
-            m_position += 1
-            Return m_elements(m_position - 1)
+            Return m_cursor.Next()
         End Function
 
         ''' <summary>Z-order 0 puts the element on top, that is last in drawing order.</summary>

@@ -31,7 +31,7 @@ Namespace ESRI.ArcGIS.DisplayUI
         ''' <summary>True on OK, when the first symbol takes the chosen font name and size.</summary>
         Public Function SelectSymbol(ByVal hParentWnd As Integer) As Boolean Implements ISymbolSelector.SelectSymbol
             Dim pSymbol As ITextSymbol = m_symbols(0)
-            Using dlg As New Form, txtFont As New TextBox, numSize As New NumericUpDown, cmdOK As New Button, cmdCancel As New Button
+            Using dlg As New Form, txtFont As New TextBox, numSize As New NumericUpDown
                 dlg.Text = "Symbol Selector"
                 dlg.ClientSize = New System.Drawing.Size(260, 90)
                 txtFont.Name = "txtFont"
@@ -42,21 +42,29 @@ Namespace ESRI.ArcGIS.DisplayUI
                 numSize.DecimalPlaces = 1
                 numSize.Maximum = 1000
                 numSize.Value = CDec(pSymbol.Size)
-                cmdOK.Text = "OK"
-                cmdOK.DialogResult = DialogResult.OK
-                cmdOK.SetBounds(90, 50, 75, 25)
-                cmdCancel.Text = "Cancel"
-                cmdCancel.DialogResult = DialogResult.Cancel
-                cmdCancel.SetBounds(175, 50, 75, 25)
-                dlg.Controls.AddRange(New Control() {txtFont, numSize, cmdOK, cmdCancel})
-                dlg.AcceptButton = cmdOK
-                dlg.CancelButton = cmdCancel
-                If dlg.ShowDialog() <> DialogResult.OK Then Return False
+                If Not StubDialog.ShowOkCancel(dlg, txtFont, numSize) Then Return False
                 pSymbol.Font.Name = txtFont.Text
                 pSymbol.Size = CDbl(numSize.Value)
                 Return True
             End Using
         End Function
     End Class
+
+    ''' <summary>The stand-in dialogs' common part: OK and Cancel at the bottom right.</summary>
+    Friend Module StubDialog
+
+        Friend Function ShowOkCancel(ByVal dlg As Form, ByVal ParamArray fields As Control()) As Boolean
+            Dim cmdOK As New Button With {.Text = "OK", .DialogResult = DialogResult.OK}
+            Dim cmdCancel As New Button With {.Text = "Cancel", .DialogResult = DialogResult.Cancel}
+            cmdOK.SetBounds(dlg.ClientSize.Width - 170, dlg.ClientSize.Height - 35, 75, 25)
+            cmdCancel.SetBounds(dlg.ClientSize.Width - 85, dlg.ClientSize.Height - 35, 75, 25)
+            dlg.Controls.AddRange(fields)
+            dlg.Controls.AddRange(New Control() {cmdOK, cmdCancel})
+            dlg.AcceptButton = cmdOK
+            dlg.CancelButton = cmdCancel
+            Return dlg.ShowDialog() = DialogResult.OK
+        End Function
+
+    End Module
 
 End Namespace

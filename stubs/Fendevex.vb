@@ -165,7 +165,7 @@ Namespace FENDEVEXExpressions
         ''' edited text, or "" on Cancel.
         ''' </summary>
         Public Function EditExpression(ByVal pTable As ITable, ByVal sExpression As String, ByVal colNumericFields As Collection, ByVal colAlphaFields As Collection) As String Implements ExpressionEditor.EditExpression
-            Using dlg As New Form, lstFields As New ListBox, txtExpression As New TextBox, cmdOK As New Button, cmdCancel As New Button
+            Using dlg As New Form, lstFields As New ListBox, txtExpression As New TextBox
                 dlg.Text = "Expression"
                 dlg.ClientSize = New System.Drawing.Size(300, 220)
                 lstFields.Name = "lstFields"
@@ -182,16 +182,7 @@ Namespace FENDEVEXExpressions
                 txtExpression.SetBounds(10, 130, 280, 20)
                 txtExpression.Text = sExpression
                 AddHandler lstFields.DoubleClick, Sub() If lstFields.SelectedItem IsNot Nothing Then txtExpression.SelectedText = lstFields.SelectedItem.ToString()
-                cmdOK.Text = "OK"
-                cmdOK.DialogResult = DialogResult.OK
-                cmdOK.SetBounds(130, 180, 75, 25)
-                cmdCancel.Text = "Cancel"
-                cmdCancel.DialogResult = DialogResult.Cancel
-                cmdCancel.SetBounds(215, 180, 75, 25)
-                dlg.Controls.AddRange(New Control() {lstFields, txtExpression, cmdOK, cmdCancel})
-                dlg.AcceptButton = cmdOK
-                dlg.CancelButton = cmdCancel
-                If dlg.ShowDialog() <> DialogResult.OK Then Return ""
+                If Not ESRI.ArcGIS.DisplayUI.StubDialog.ShowOkCancel(dlg, lstFields, txtExpression) Then Return ""
                 Return txtExpression.Text
             End Using
         End Function

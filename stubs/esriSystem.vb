@@ -130,30 +130,43 @@ Namespace ESRI.ArcGIS.esriSystem
         Function [Next]() As Object
     End Interface
 
+    ''' <summary>A list handed out one item at a time from Reset on, as the host's enumerations are.</summary>
+    Public Class ItemCursor(Of T As Class)
+        Public ReadOnly Items As New List(Of T)
+        Private m_position As Integer
+
+        Public Sub Reset()
+            m_position = 0
+        End Sub
+
+        Public Function [Next]() As T
+            If m_position >= Items.Count Then Return Nothing
+            m_position += 1
+            Return Items(m_position - 1)
+        End Function
+    End Class
+
     Public Class SetClass
         Implements ISet
 
-        Private m_items As New List(Of Object)
-        Private m_position As Integer
+        Private ReadOnly m_items As New ItemCursor(Of Object)
 
         Public ReadOnly Property Count As Integer Implements ISet.Count
             Get
-                Return m_items.Count
+                Return m_items.Items.Count
             End Get
         End Property
 
         Public Sub Add(ByVal unk As Object) Implements ISet.Add
-            m_items.Add(unk)
+            m_items.Items.Add(unk)
         End Sub
 
         Public Sub Reset() Implements ISet.Reset
-            m_position = 0
+            m_items.Reset()
         End Sub
 
         Public Function [Next]() As Object Implements ISet.Next
-            If m_position >= m_items.Count Then Return Nothing
-            m_position += 1
-            Return m_items(m_position - 1)
+            Return m_items.Next()
         End Function
     End Class
 

@@ -67,6 +67,22 @@ Public Class PropertyPageTests
     End Sub
 
     <Fact>
+    Public Sub DataFramesAreListedFromTheLayoutGroupsAndElementEnumerations()
+        Dim host As New Host
+        Dim pGrouped As New GroupElement
+        pGrouped.AddElement(New MapFrame With {.Name = "Inset", .Geometry = Host.Box(0, 0, 1, 1), .Map = New Map With {.Name = "Inset"}})
+        host.Layout.AddElement(pGrouped, 0)
+        Dim pEnum As New EnumElement
+        pEnum.Elements.Add(New MapFrame With {.Name = "Overview", .Geometry = Host.Box(0, 0, 1, 1), .Map = New Map With {.Name = "Overview"}})
+        host.Layout.AddElement(pEnum, 0)
+        Using page As DetailFramePropertyPage = host.OpenPage()
+            Assert.Equal({"<None>", "Main", "Inset", "Overview"}, page.cmbDataFrame.Items.Cast(Of String)())
+            page.cmbDataFrame.SelectedIndex = 3
+            Assert.Equal({"<None>"}, page.cmbDetailLayer.Items.Cast(Of String)())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub TheRefusedLicenceLeavesTheTabsDisabled()
         Using page As DetailFramePropertyPage = New Host().OpenPage()
             Assert.False(page.SSTabDetailFrameProperties.Enabled)
