@@ -549,11 +549,7 @@ Namespace ESRI.ArcGIS.Carto
 
         ''' <summary>Also finds the layer inside group layers.</summary>
         Public Sub DeleteLayer(ByVal Layer As ILayer) Implements IMap.DeleteLayer
-            If Not m_layers.Remove(Layer) Then
-                For Each pGroup As GroupLayer In m_layers.OfType(Of GroupLayer)()
-                    pGroup.Delete(Layer)
-                Next
-            End If
+            GroupLayer.RemoveFrom(m_layers, Layer)
         End Sub
 
         Public ReadOnly Property ScreenDisplay As IScreenDisplay Implements IActiveView.ScreenDisplay
@@ -708,10 +704,11 @@ Namespace ESRI.ArcGIS.Carto
             m_layers.Add(Layer)
         End Sub
 
-        Friend Sub Delete(ByVal Layer As ILayer)
-            If Not m_layers.Remove(Layer) Then
-                For Each pGroup As GroupLayer In m_layers.OfType(Of GroupLayer)()
-                    pGroup.Delete(Layer)
+        ''' <summary>Removes the layer from the list, or from the group layers in it.</summary>
+        Friend Shared Sub RemoveFrom(ByVal layers As List(Of ILayer), ByVal Layer As ILayer)
+            If Not layers.Remove(Layer) Then
+                For Each pGroup As GroupLayer In layers.OfType(Of GroupLayer)()
+                    RemoveFrom(pGroup.m_layers, Layer)
                 Next
             End If
         End Sub
