@@ -299,9 +299,13 @@ Partial Public Class DetailFramePropertyPage
 
         Dim strLayerName As String
 
+        ' Guarded so that clearing the layer combo does not overwrite m_sLayerName, which the
+        ' data-frame change below compares against.
+        m_bInitializing = True
         cmbDetailLayer.Items.Clear()
         cmbDetailLayer.Items.Add("<None>")
         cmbDetailLayer.Text = "<None>"
+        m_bInitializing = False
         tvwLayers.Nodes.Clear()
 
         m_sDataFrameName = cmbDataFrame.Text

@@ -91,20 +91,32 @@ Public Class PropertyPageTests
 
     <Fact>
     Public Sub ChoosingADataFrameRebuildsItsLayersAndTheTabsFollow()
-        Using page As DetailFramePropertyPage = New Host().OpenPage()
+        Dim host As New Host
+        Dim pInset As New Map With {.Name = "Inset"}
+        pInset.AddLayer(New FeatureLayer With {.Name = "Blocks", .FeatureClass = New ESRI.ArcGIS.Geodatabase.FeatureClass()})
+        pInset.AddLayer(New FeatureLayer With {.Name = "Parcels", .FeatureClass = New ESRI.ArcGIS.Geodatabase.FeatureClass()})
+        host.Layout.AddElement(New MapFrame With {.Name = "Inset", .Geometry = Host.Box(0, 0, 1, 1), .Map = pInset}, 0)
+        Using page As DetailFramePropertyPage = host.OpenPage()
             page.cmbDataFrame.SelectedIndex = 0
             Assert.False(Host.TabEnabled(page, 1))
             Assert.Equal({"<None>"}, page.cmbDetailLayer.Items.Cast(Of String)())
             Assert.Equal(0, page.tvwLayers.Nodes.Count)
 
-            ' Clearing the layer list already chose "<None>", so the frame comes back without a layer.
+            ' A data frame with a layer of the chosen name keeps that layer chosen.
+            page.cmbDataFrame.SelectedIndex = 2
+            Assert.Equal({"<None>", "Blocks", "Parcels"}, page.cmbDetailLayer.Items.Cast(Of String)())
+            Assert.Equal(2, page.tvwLayers.Nodes.Count)
+            Assert.Equal("Parcels", page.cmbDetailLayer.Text)
+            Assert.True(Host.TabEnabled(page, 2))
+            Assert.True(page.IsPageDirty)
+
+            ' One without it leaves "<None>" and the tabs off.
+            page.cmbDetailLayer.SelectedIndex = 1
             page.cmbDataFrame.SelectedIndex = 1
             Assert.Equal(4, page.cmbDetailLayer.Items.Count)
             Assert.Equal(3, page.tvwLayers.Nodes.Count)
+            Assert.Equal("<None>", page.cmbDetailLayer.Text)
             Assert.False(Host.TabEnabled(page, 2))
-            page.cmbDetailLayer.SelectedIndex = 1
-            Assert.True(Host.TabEnabled(page, 2))
-            Assert.True(page.IsPageDirty)
         End Using
     End Sub
 
