@@ -97,7 +97,7 @@ Partial Public Class DetailFramePropertyPage
     Private m_lLayersOption As Integer
     Private m_pSelectedLayers As ESRI.ArcGIS.esriSystem.IPropertySet
     Private m_bTurnOnLayers As Boolean
-    Private m_iNewLayerOption As Boolean
+    Private m_iNewLayerOption As Short
     Private m_bAddTitle As Boolean
     Private m_sTitleExpression As String
     Private m_pTitleFontSymbol As ESRI.ArcGIS.Display.ISimpleTextSymbol

@@ -410,7 +410,7 @@ Partial Public Class DetailFramePropertyPage
         Dim lLayersOption As Integer
         Dim pSelectedLayers As IPropertySet
         Dim bTurnOnLayers As Boolean
-        Dim iNewLayerOption As Boolean
+        Dim iNewLayerOption As Short
         Dim bAddTitle As Boolean
         Dim sTitleExpression As String
         Dim pTitleFontSymbol As ISimpleTextSymbol
@@ -527,11 +527,11 @@ Partial Public Class DetailFramePropertyPage
         bTurnOnLayers = chkTurnLayersOn.CheckState = Windows.Forms.CheckState.Checked
 
         If optNewLayersIgnore.Checked = True Then
-            iNewLayerOption = False
+            iNewLayerOption = 0
         ElseIf optNewLayersOff.Checked = True Then
-            iNewLayerOption = True
+            iNewLayerOption = 1
         ElseIf optNewLayersOn.Checked = True Then
-            iNewLayerOption = True
+            iNewLayerOption = 2
         End If
 
         bAddTitle = chkTitleDetail.CheckState = Windows.Forms.CheckState.Checked

@@ -62,7 +62,7 @@ Public Class LorleDexManager
     Private m_lLayersOption As Integer 'Stores Detail Layers Option
     Private m_pSelectedLayers As IPropertySet 'Stores Selected Layers Visibility
     Private m_bTurnOnLayers As Boolean 'Stores Detail Layers Turn On boolean
-    Private m_iNewLayerOption As Boolean 'Stores New Layers Option
+    Private m_iNewLayerOption As Short 'Stores New Layers Option
     Private m_bAddTitle As Boolean 'Stores Add Title boolean
     Private m_sTitleExpression As String 'Stores Title Expression
     Private m_pTitleFontSymbol As ISimpleTextSymbol 'Stores TitleFontSymbol
@@ -621,7 +621,8 @@ Public Class LorleDexManager
                     If m_lSelectionOption = 0 Or m_lSelectionOption = 2 Then 'Intersects
                         ' All three flags start as True. Under On Error Resume Next, a
                         ' relational test that raises leaves its flag True, so a feature whose
-                        ' test fails with an error is still kept.
+                        ' test fails with an error is still kept. The handler is restored
+                        ' right after the three tests.
                         bIsVisible = True
                         CanIntersect = True
                         bOverlaps = True
@@ -629,6 +630,7 @@ Public Class LorleDexManager
                         bIsVisible = pRelOp.Contains(pFeatureGeometry)
                         CanIntersect = pRelOp.Crosses(pFeatureGeometry)
                         bOverlaps = pRelOp.Overlaps(pFeatureGeometry)
+                        On Error GoTo ErrorHandler
                         ' Selection options 0 and 2 keep a feature that lies inside the page
                         ' shape, crosses it or overlaps it. Options 1 and 3 keep only features
                         ' the shape fully contains. Any other option value leaves bPassQuery
@@ -1719,11 +1721,10 @@ ErrorHandler:
         'Determine visibility of layers
         pPS = m_pSelectedLayers
         '(m_iNewLayerOption = esriOptTurnOn, esriOptTurnOff, esriOptPersist)
-        m_iNewLayerOpt = -m_iNewLayerOption
+        m_iNewLayerOpt = m_iNewLayerOption
 
-        ' m_iNewLayerOpt is the negated Boolean. True converts to -1, so the negation gives 1,
-        ' which turns layers without a saved setting off. False gives 0, which leaves those
-        ' layers unchanged.
+        ' 1 turns layers without a saved setting off, 2 turns them on, and 0 leaves them
+        ' unchanged.
         With pMapframe.Map
             For i = 0 To .LayerCount - 1
                 pTmp = .Layer(i)

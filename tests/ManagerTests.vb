@@ -163,9 +163,14 @@ Public Class ManagerTests
         host.Draw("LayersOption", 1, "SelectedLayers", pSaved)
         Assert.Equal({"Parcels", "Roads", "Labels"}, layerNames())
         Assert.Equal(0, DirectCast(host.Details()(0).Map.Layer(2), ICompositeLayer).Count)
-        ' Layers without a saved setting are turned off, and so left out, under the new-layer option.
-        host.Draw("NewLayerOption", True)
+        ' Layers without a saved setting are turned off, and so left out, under the option to turn them off.
+        host.Draw("NewLayerOption", 1S)
         Assert.Equal({"Roads"}, layerNames())
+        ' Under the option to turn them on, hidden Roads shows once it has no saved setting.
+        Dim pNamesOnly As IPropertySet = New PropertySet
+        pNamesOnly.SetProperty("{N}", False)
+        host.Draw("NewLayerOption", 2S, "SelectedLayers", pNamesOnly)
+        Assert.Equal({"Parcels", "Roads", "Labels"}, layerNames())
         ' The data frame itself keeps its layers as they were.
         Assert.False(host.Roads.Visible)
         Assert.Equal(1, host.Labels.Count)

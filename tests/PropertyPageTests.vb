@@ -158,7 +158,7 @@ Public Class PropertyPageTests
             page.txtBottomMargin.Text = "0.3"
             page.optUseSelectedLayers.Checked = True
             page.chkTurnLayersOn.Checked = True
-            page.optNewLayersOff.Checked = True
+            page.optNewLayersOn.Checked = True
             page.optTitleLeft.Checked = True
             DirectCast(page.Controls.Find("txtTitleRotation", True)(0), NumericUpDown).Value = 45
             page.chkAllowFrameExpansion.Checked = True
@@ -174,10 +174,13 @@ Public Class PropertyPageTests
         Assert.Equal(0.3, pStored.GetProperty("DetailMarginBottom"))
         Assert.Equal(1, pStored.GetProperty("LayersOption"))
         Assert.True(pStored.GetProperty("TurnOnLayers"))
-        Assert.True(pStored.GetProperty("NewLayerOption"))
+        Assert.Equal(2S, pStored.GetProperty("NewLayerOption"))
         Assert.Equal(2, pStored.GetProperty("TitlePositionOption"))
         Assert.Equal(45.0, pStored.GetProperty("TitleRotation"))
         Assert.True(pStored.GetProperty("AllowFrameExpansion"))
+        Using page As DetailFramePropertyPage = host.OpenPage()
+            Assert.True(page.optNewLayersOn.Checked)
+        End Using
     End Sub
 
     <Fact>
