@@ -73,52 +73,55 @@ Partial Module General_Functions
         Dim pad As Integer
         pad = 0
 
-        If hDC <> CType(0, IntPtr) Then
-            'create the envelope to draw the geometry into
-            Dim pEnv As IEnvelope
-            pEnv = New Envelope
-            ' Marker symbols get only the upper half of the image area. For width 40 and height 21
-            ' with pad 0, the envelope is (0, 10.5)-(40, 21), because "/" here is floating-point
-            ' division.
-            If TypeOf symbol Is IMarkerSymbol Then
-                pEnv.PutCoords(pad, (height - pad) / 2, width - pad, height - pad)
-            ElseIf TypeOf symbol Is ITextSymbol Then
-                pEnv.PutCoords(pad, (height - pad) / 2, width - pad, height - pad)
-            ElseIf TypeOf symbol Is ILineSymbol Or TypeOf symbol Is ITextSymbol Then
-                pEnv.PutCoords(pad, (height - pad) / 2, width - pad, height - pad)
-            Else
-                ' Fill and other symbols use the whole image area.
-                pEnv.PutCoords(pad, pad, width - pad, height - pad)
+        Try
+            If hDC <> CType(0, IntPtr) Then
+                'create the envelope to draw the geometry into
+                Dim pEnv As IEnvelope
+                pEnv = New Envelope
+                ' Marker symbols use the whole image area, so the marker sits at its centre. Text and
+                ' line symbols get only the upper half: for width 40 and height 21 with pad 0, the
+                ' envelope is (0, 10.5)-(40, 21), because "/" here is floating-point division.
+                If TypeOf symbol Is IMarkerSymbol Then
+                    pEnv.PutCoords(pad, pad, width - pad, height - pad)
+                ElseIf TypeOf symbol Is ITextSymbol Then
+                    pEnv.PutCoords(pad, (height - pad) / 2, width - pad, height - pad)
+                ElseIf TypeOf symbol Is ILineSymbol Or TypeOf symbol Is ITextSymbol Then
+                    pEnv.PutCoords(pad, (height - pad) / 2, width - pad, height - pad)
+                Else
+                    ' Fill and other symbols use the whole image area.
+                    pEnv.PutCoords(pad, pad, width - pad, height - pad)
+                End If
+
+                'create the display transformation
+                Dim pDispTrans As ITransformation
+                pDispTrans = CreateTransFromDC(CInt(hDC), width, height)
+
+                'get a geometry for the symbol
+                pGeom = CreateSymShape(symbol, pEnv)
+
+                If pDispTrans IsNot Nothing And pGeom IsNot Nothing Then
+                    'ok good to draw
+                    'setup the dc for the symbol being drawn
+                    symbol.SetupDC(CInt(hDC), pDispTrans)
+
+                    'draw the symbol to the dc
+                    symbol.Draw(pGeom)
+
+                    'reset the dc as were finished drawing the symbol
+                    symbol.ResetDC()
+                Else
+                    'the symbol could not be drawn raise an error
+                    Err.Raise(vbObjectError + 7008, "basDrawSymbol.DrawToDC", "Could not create required Transformation or Geometry for this draw operation.")
+                End If
             End If
 
-            'create the display transformation
-            Dim pDispTrans As ITransformation
-            pDispTrans = CreateTransFromDC(CInt(hDC), width, height)
+        Finally
+            'Release the device context
+            g.ReleaseHdc(hDC)
 
-            'get a geometry for the symbol
-            pGeom = CreateSymShape(symbol, pEnv)
-
-            If pDispTrans IsNot Nothing And pGeom IsNot Nothing Then
-                'ok good to draw
-                'setup the dc for the symbol being drawn
-                symbol.SetupDC(CInt(hDC), pDispTrans)
-
-                'draw the symbol to the dc
-                symbol.Draw(pGeom)
-
-                'reset the dc as were finished drawing the symbol
-                symbol.ResetDC()
-            Else
-                'the symbol could not be drawn raise an error
-                Err.Raise(vbObjectError + 7008, "basDrawSymbol.DrawToDC", "Could not create required Transformation or Geometry for this draw operation.")
-            End If
-        End If
-
-        'Release the device context
-        g.ReleaseHdc(hDC)
-
-        'cleanup
-        g.Dispose()
+            'cleanup
+            g.Dispose()
+        End Try
 
         'return the new image
         Return bmp
