@@ -105,7 +105,7 @@ Partial Public Class DetailFramePropertyPage
 
             ' Maps are read-only - if current map is read only, no changes are possible
             ' so just return
-            If Not MapDocument.InEditOperation Then
+            If Not MapIsNotReadOnly() Then
                 Return
             End If
 
@@ -161,8 +161,7 @@ Partial Public Class DetailFramePropertyPage
                         ' shows the message, and m_bDirty stays True.
                         .MarginDistance = CDbl(txtMarginDistance.Text)
                         ' The index maps straight to the margin type value, so the order of
-                        ' MarginTypes must match that enumeration. With no selection this writes
-                        ' -1.
+                        ' MarginTypes must match that enumeration.
                         .MarginType = CShort(cmbMarginType.SelectedIndex)
                     Case OptExtentFixed.Checked
                         .ExtentType = esriDetailFrameExtentType.esriDFFixedScale
@@ -180,7 +179,8 @@ Partial Public Class DetailFramePropertyPage
                 .RightMargin = CDbl(txtRightMargin.Text)
 
                 'Set the data layer properties 
-                .MapIdentifier = cmbDetailOrder.SelectedIndex
+                .MapIdentifier = If(optDetailOrderUp.Checked, 1, 0)
+                .DetailDirection = cmbDetailOrder.SelectedIndex
                 ' SelectionOption is written a second time from the same index, and this later
                 ' assignment is the one that stays.
                 .SelectionOption = cmbSelectionOptions.SelectedIndex
@@ -295,7 +295,7 @@ Partial Public Class DetailFramePropertyPage
                 Exit Sub
             End If
             bIAmWorking = True
-            Me.CreateGraphics()
+            Me.CreateGraphics().Dispose()
             X = 1
             Y = 1
             W = SSTabDetailFrameProperties.ClientRectangle.Width
@@ -515,19 +515,19 @@ Partial Public Class DetailFramePropertyPage
                     ' ArgumentOutOfRangeException ends the load.
                     cmbSelectionOptions.SelectedIndex = .SelectionOption
 
-                    ' cmbMarginType is filled only for auto-scale frames. For a fixed-scale frame
-                    ' it stays empty and txtMarginDistance keeps its designer text.
+                    ' The margin distance and type are filled for every frame, so a fixed-scale
+                    ' frame switched to automatic still has both to apply.
+                    'Margin Distance - double less than 1
+                    txtMarginDistance.Text = CStr(m_clsDetailFrameElement.MarginDistance)
+
+                    'Margin Type - select predefined units
+                    cmbMarginType.Items.AddRange(MarginTypes)
+                    cmbMarginType.SelectedIndex = CInt(m_clsDetailFrameElement.MarginType)
+
                     Select Case .ExtentType
 
                         Case esriDetailFrameExtentType.esriDFAutoScale
                             optExtentAutomatic.Checked = True
-
-                            'Margin Distance - double less than 1
-                            txtMarginDistance.Text = CStr(m_clsDetailFrameElement.MarginDistance)
-
-                            'Margin Type - select predefined units
-                            cmbMarginType.Items.AddRange(MarginTypes)
-                            cmbMarginType.SelectedIndex = CInt(m_clsDetailFrameElement.MarginType)
 
                         Case esriDetailFrameExtentType.esriDFFixedScale
                             OptExtentFixed.Checked = True
@@ -648,9 +648,14 @@ Partial Public Class DetailFramePropertyPage
 
 NoDetailFrame:
 
-' This label sits inside the Try, so any exception above skips both the read-only switch and the
-' dirty reset.
 Exit_Procedure:
+
+            Catch exc As Exception
+
+                ' A failed load is shown, as Apply shows its errors.
+                MsgBox(exc.Message)
+
+            Finally
 
                 ' Maps are read-only - If map is read-only, set properties page to read-only
                 If Not MapIsNotReadOnly() Then
@@ -660,14 +665,6 @@ Exit_Procedure:
                 'Set IsPageDirty to False as this is the initial load
                 'of the dialog
                 m_bDirty = False
-
-
-            Catch exc As Exception
-
-                'Do not permit error within a try-catch block to show message
-
-            Finally
-
 
             End Try
 
