@@ -20,7 +20,7 @@ Partial Public Class DetailFramePropertyPage
         Dim colAlphaField As Collection
         colNumericField = New Collection
         colAlphaField = New Collection
-        Dim FieldAlias As String
+        Dim sTitleExpression As String
         'Used for the FENDEVEX expression evaulator 
 
 
@@ -38,21 +38,21 @@ Partial Public Class DetailFramePropertyPage
         If cmbDetailLayer.Text <> "<None>" Then
             ' SelectedIndex indexes m_pDetailLayers, so that list must stay in the same order as
             ' the combo box items.
-            pFeatureLayer = DirectCast(m_pDetailLayers(cmbDetailLayer.SelectedIndex), IFeatureLayer)
+            pFeatureLayer = m_pDetailLayers(cmbDetailLayer.SelectedIndex)
             pFeatureClass = pFeatureLayer.FeatureClass
             ' The display table is used so that joined fields are offered as well as the feature
             ' class fields.
-            pDisplayTable = DirectCast(pFeatureLayer, IDisplayTable)
+            pDisplayTable = pFeatureLayer
             pTable = pDisplayTable.DisplayTable
-            FieldAlias = m_pExpressionBuilder.EditExpression(pTable, txtTitleText.Text, colNumericField, colAlphaField)
+            sTitleExpression = m_pExpressionBuilder.EditExpression(pTable, txtTitleText.Text, colNumericField, colAlphaField)
             ' An empty result leaves the current title unchanged.
-            If FieldAlias <> "" Then
-                txtTitleText.Text = FieldAlias
+            If sTitleExpression <> "" Then
+                txtTitleText.Text = sTitleExpression
             End If
         Else
-            FieldAlias = m_pExpressionBuilder.EditExpression(DirectCast(Nothing, ITable), txtTitleText.Text, colNumericField, colAlphaField)
-            If FieldAlias <> "" Then
-                txtTitleText.Text = FieldAlias
+            sTitleExpression = m_pExpressionBuilder.EditExpression(Nothing, txtTitleText.Text, colNumericField, colAlphaField)
+            If sTitleExpression <> "" Then
+                txtTitleText.Text = sTitleExpression
             End If
         End If
     End Sub
@@ -95,7 +95,7 @@ Partial Public Class DetailFramePropertyPage
         Dim TempNodeb As System.Windows.Forms.TreeNode
         Dim TempNodec As System.Windows.Forms.TreeNode
         Dim TempNoded As System.Windows.Forms.TreeNode
-        Dim iLayer As ILayer
+        Dim pLayer As ILayer
         Dim BaseKey As String
 
         Dim pMap As IMap
@@ -109,19 +109,19 @@ Partial Public Class DetailFramePropertyPage
 
         'Add the data frame
         For i = 0 To pMap.LayerCount - 1
-            iLayer = pMap.Layer(i)
+            pLayer = pMap.Layer(i)
 
 
             ' Nodes are keyed by the layer ID so that nested groups can later locate their parent
             ' node with Find.
-            tvwLayers.Nodes.Add(GetUniqueLayerID(iLayer), iLayer.Name)
-            tvwLayers.Nodes(GetUniqueLayerID(iLayer)).Checked = iLayer.Visible
+            tvwLayers.Nodes.Add(GetUniqueLayerID(pLayer), pLayer.Name)
+            tvwLayers.Nodes(GetUniqueLayerID(pLayer)).Checked = pLayer.Visible
 
-            If TypeOf iLayer Is IGroupLayer Then
+            If TypeOf pLayer Is IGroupLayer Then
                 'Not sure why this is needed, but it fixes the apparent identity memory leak.
                 'Workaround.
-                BaseKey = GetUniqueLayerID(iLayer)
-                PopulateGroupLayerVisibility(iLayer, BaseKey)
+                BaseKey = GetUniqueLayerID(pLayer)
+                PopulateGroupLayerVisibility(pLayer, BaseKey)
             End If
 
         Next
@@ -157,20 +157,20 @@ Partial Public Class DetailFramePropertyPage
 
     Private Sub PopulateGroupLayerVisibility(ByRef pLayer As ESRI.ArcGIS.Carto.ILayer, ByRef BaseKey As String)
         Dim pCompLayer As ESRI.ArcGIS.Carto.ICompositeLayer
-        Dim iLayer As ESRI.ArcGIS.Carto.ILayer
+        Dim pSubLayer As ESRI.ArcGIS.Carto.ILayer
         Dim i As Object
 
         ' Only group layers are passed in, so the cast to ICompositeLayer holds.
         pCompLayer = pLayer
         For i = 0 To pCompLayer.Count - 1
-            iLayer = pCompLayer.Layer(i)
+            pSubLayer = pCompLayer.Layer(i)
             ' Find searches the whole tree by key and takes the first match, so every layer ID
             ' must be unique. The parent node always exists here because it is added before this
             ' call.
-            tvwLayers.Nodes.Find(BaseKey, True)(0).Nodes.Add(GetUniqueLayerID(iLayer), iLayer.Name)
-            tvwLayers.Nodes.Find(GetUniqueLayerID(iLayer), True)(0).Checked = iLayer.Visible
-            If TypeOf iLayer Is IGroupLayer Then
-                PopulateGroupLayerVisibility(iLayer, GetUniqueLayerID(iLayer))
+            tvwLayers.Nodes.Find(BaseKey, True)(0).Nodes.Add(GetUniqueLayerID(pSubLayer), pSubLayer.Name)
+            tvwLayers.Nodes.Find(GetUniqueLayerID(pSubLayer), True)(0).Checked = pSubLayer.Visible
+            If TypeOf pSubLayer Is IGroupLayer Then
+                PopulateGroupLayerVisibility(pSubLayer, GetUniqueLayerID(pSubLayer))
             End If
         Next
 

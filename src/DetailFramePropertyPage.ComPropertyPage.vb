@@ -133,7 +133,7 @@ Partial Public Class DetailFramePropertyPage
 
 #End Region
 
-#Region "IComProeprtyPage Interface Implementation"
+#Region "IComPropertyPage Interface Implementation"
     Public Function Activate() As Integer Implements IComPropertyPage.Activate
         Me.SetupForActivation()
         ' Whatever SetupForActivation did, the page starts clean after activation.
@@ -159,11 +159,9 @@ Partial Public Class DetailFramePropertyPage
             If TypeOf obj Is ESRI.ArcGIS.Carto.IGroupElement = True Then
                 Dim pGroupElement As ESRI.ArcGIS.Carto.IGroupElement = obj
                 If General_Functions.HasDetailFrameProperties(pGroupElement) = True Then
-                    obj = pGroupElement
                     found = True
                     Exit Do
                 End If
-                obj = pGroupElement
             End If
 
             obj = objects.Next()
@@ -175,7 +173,6 @@ Partial Public Class DetailFramePropertyPage
     Public Sub Apply() Implements IComPropertyPage.Apply
         Try
 
-            Dim bSuccess As Object
             ' With no changes, Apply leaves the element untouched.
             If Me.m_dirtyFlag = True Then
                 '
@@ -189,7 +186,7 @@ Partial Public Class DetailFramePropertyPage
                 ' The element gets its own copy of the working set, so later edits on this page
                 ' never reach the element's set until the next Apply.
                 Dim pPropertySet As ESRI.ArcGIS.esriSystem.IPropertySet = pObjectCopy.Copy(Me.m_DetailFrameProperties)
-                bSuccess = General_Functions.SetDetailFrameProperties(Me.m_DetailFrameElement, pPropertySet)
+                General_Functions.SetDetailFrameProperties(Me.m_DetailFrameElement, pPropertySet)
 
                 'now you can draw that detail.
                 Dim pDetailFrameManager As New LorleDexManager
@@ -328,11 +325,10 @@ Partial Public Class DetailFramePropertyPage
             If TypeOf obj Is ESRI.ArcGIS.Carto.IGroupElement = True Then
                 Dim pGroupElement As ESRI.ArcGIS.Carto.IGroupElement = obj
                 If General_Functions.HasDetailFrameProperties(pGroupElement) = True Then
-                    obj = pGroupElement
-                    Me.m_DetailFrameElement = obj
+                    Me.m_DetailFrameElement = pGroupElement
 
 
-                    Dim pTmpPropertySet As IPropertySet = General_Functions.GetDetailFrameProperties(obj)
+                    Dim pTmpPropertySet As IPropertySet = General_Functions.GetDetailFrameProperties(pGroupElement)
                     'make a copy that can be modified with out modifying the original
                     Dim pObjectCopy As ESRI.ArcGIS.esriSystem.IObjectCopy = New ESRI.ArcGIS.esriSystem.ObjectCopy
                     ' Edits on the page go to this copy only; the element keeps its settings until

@@ -133,7 +133,7 @@ Partial Public Class DetailFramePropertyPage
         Dim obj As Object
 
         obj = CreateObject("esriFramework.AppRef")
-        pTmpApp = CType(obj, IApplication)
+        pTmpApp = obj
 
         Dim pMxDoc As IMxDocument
         Dim pPageLayout As IPageLayout
@@ -148,8 +148,8 @@ Partial Public Class DetailFramePropertyPage
         ' match wins for m_pDataFrame and lIndex.
         For i = 1 To m_pDataFrames.Count
             pData = m_pDataFrames(i)
-            pTmpElement = CType(pData, IElement)
-            pTmpElementProps = CType(pTmpElement, IElementProperties)
+            pTmpElement = pData
+            pTmpElementProps = pTmpElement
             sName = pTmpElementProps.Name
             If sName = m_sDataFrameName Then
                 'make this one the selected one

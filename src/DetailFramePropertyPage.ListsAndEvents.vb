@@ -27,7 +27,6 @@ Partial Public Class DetailFramePropertyPage
     ''' result, never Nothing.
     ''' </summary>
     Private Function MakeNodeCollection(ByVal Nodes As TreeNodeCollection) As Collection
-        Dim oNewCol As Collection = Nothing
         Dim oNode As TreeNode
         Dim oRetCol As New Collection
         For Each oNode In Nodes
@@ -48,8 +47,7 @@ Partial Public Class DetailFramePropertyPage
                 Next
             Next
         Next
-        oNewCol = oRetCol
-        Return oNewCol
+        Return oRetCol
     End Function
 
     Private Sub PopulateLayersTreeViews()
@@ -336,18 +334,18 @@ Partial Public Class DetailFramePropertyPage
 			Next
 
             PopulateLayersTreeViews()
-            Dim blnValidIndexLayer As Boolean = False
+            Dim blnValidDetailLayer As Boolean = False
             ' Keeps the layer chosen earlier if a layer with the same name exists in the new data
             ' frame. Otherwise m_sLayerName stays as it was, but the layer is marked invalid.
             If m_sLayerName <> "<None>" Then
 				For i2 As Integer = 0 To cmbDetailLayer.Items.Count - 1
                     strLayerName = cmbDetailLayer.Items.Item(i2).ToString
                     If strLayerName = m_sLayerName Then
-                        blnValidIndexLayer = True
+                        blnValidDetailLayer = True
                         cmbDetailLayer.Text = strLayerName
                     End If
 				Next
-				m_bValidLayer = blnValidIndexLayer
+				m_bValidLayer = blnValidDetailLayer
 
             Else
                 m_bValidLayer = False
@@ -373,7 +371,7 @@ Partial Public Class DetailFramePropertyPage
         UpdateProperties()
 
     End Sub
-    Private Sub cmbIndexLayer_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmbDetailLayer.SelectedIndexChanged
+    Private Sub cmbDetailLayer_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmbDetailLayer.SelectedIndexChanged
         If m_bInitializing Then Exit Sub
 
         ' The name is stored even when it is "<None>", so a later data-frame change can compare
@@ -463,22 +461,22 @@ Partial Public Class DetailFramePropertyPage
         UpdateProperties()
     End Sub
 
-    Private Sub txtTopMargin_TextChanged_1(ByVal sender As Object, ByVal e As EventArgs) Handles txtTopMargin.TextChanged
+    Private Sub txtTopMargin_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles txtTopMargin.TextChanged
         If m_bInitializing Then Exit Sub
         UpdateProperties()
     End Sub
 
-    Private Sub txtBottomMargin_TextChanged_1(ByVal sender As Object, ByVal e As EventArgs) Handles txtBottomMargin.TextChanged
+    Private Sub txtBottomMargin_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles txtBottomMargin.TextChanged
         If m_bInitializing Then Exit Sub
         UpdateProperties()
     End Sub
 
-    Private Sub txtLeftMargin_TextChanged_1(ByVal sender As Object, ByVal e As EventArgs) Handles txtLeftMargin.TextChanged
+    Private Sub txtLeftMargin_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles txtLeftMargin.TextChanged
         If m_bInitializing Then Exit Sub
         UpdateProperties()
     End Sub
 
-    Private Sub txtRightMargin_TextChanged_1(ByVal sender As Object, ByVal e As EventArgs) Handles txtRightMargin.TextChanged
+    Private Sub txtRightMargin_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles txtRightMargin.TextChanged
         If m_bInitializing Then Exit Sub
         UpdateProperties()
     End Sub
