@@ -32,7 +32,7 @@ Public Class LorleDexManager
 
     Private m_bDetailFrameSet As Boolean 'Flag
     Private m_pDetailFrame As IGroupElement 'GroupElement from (Control)
-    Private DetailFrameProperties As IPropertySet 'DetailFrame Properties Set
+    Private m_pDetailFrameProperties As IPropertySet 'DetailFrame Properties Set
     Private m_pMapSeriesManager As FENDEVEXMapSeriesManager 'Instance of MapSeries Extension
     Private m_pExpressionEvaluator As FENDEVEXExpressionEvaluator 'Instance of Expression Evaluator
     Private m_pMapSeriesFrames As Collection 'Collection of MapSeries Frames
@@ -159,7 +159,6 @@ Public Class LorleDexManager
 
             'Get current application
             Dim pAppRef As Object
-            Dim pAppObj As System.Type
             ' The AppRef ProgID returns the running ArcMap application, so this works only
             ' inside the ArcMap process.
             pAppRef = CreateObject("esriFramework.AppRef")
@@ -169,8 +168,8 @@ Public Class LorleDexManager
             Dim pElement As IElement
             Dim pCustomPropertySet As IPropertySet
             Dim pElementProperties As IElementProperties
-            Dim pFENDEVEXPropertySet1 As IPropertySet
-            Dim pFENDEVEXPropertySet2 As IPropertySet
+            Dim pSelriNexProperties As IPropertySet
+            Dim pSelectedLayers As IPropertySet
 
             'Get ArcMap Document
             Dim pMxDoc As IMxDocument
@@ -203,49 +202,49 @@ Public Class LorleDexManager
             ' Properties sit two levels deep, SelriNexProperties and then
             ' DetailFrameProperties. CheckDetailSizing and CheckElementProperties read the
             ' same path, so a renamed key must change in all three.
-            pFENDEVEXPropertySet1 = pCustomPropertySet.GetProperty("SelriNexProperties")
-            DetailFrameProperties = pFENDEVEXPropertySet1.GetProperty("DetailFrameProperties")
+            pSelriNexProperties = pCustomPropertySet.GetProperty("SelriNexProperties")
+            m_pDetailFrameProperties = pSelriNexProperties.GetProperty("DetailFrameProperties")
 
             'Organize property variables
-            m_sDataFrameName = DetailFrameProperties.GetProperty("DataFrameName")
-            m_sLayerName = DetailFrameProperties.GetProperty("LayerName")
-            m_lSelectionOption = DetailFrameProperties.GetProperty("SelectionOption")
-            m_dDetailHeight = DetailFrameProperties.GetProperty("DetailHeight")
-            m_dDetailWidth = DetailFrameProperties.GetProperty("DetailWidth")
-            m_dDetailMarginTop = DetailFrameProperties.GetProperty("DetailMarginTop")
-            m_dDetailMarginBottom = DetailFrameProperties.GetProperty("DetailMarginBottom")
-            m_dDetailMarginLeft = DetailFrameProperties.GetProperty("DetailMarginLeft")
-            m_dDetailMarginRight = DetailFrameProperties.GetProperty("DetailMarginRight")
-            m_lScaleOption = DetailFrameProperties.GetProperty("ScaleOption")
-            m_sScaleMarginType = DetailFrameProperties.GetProperty("ScaleMarginType")
-            m_dScaleMarginDistance = DetailFrameProperties.GetProperty("ScaleMarginDistance")
-            m_dScaleFixedScale = DetailFrameProperties.GetProperty("ScaleFixedScale")
-            m_dScaleRounding = DetailFrameProperties.GetProperty("ScaleRounding")
-            m_dScaleMinimum = DetailFrameProperties.GetProperty("ScaleMinimum")
-            m_dScaleMaximum = DetailFrameProperties.GetProperty("ScaleMaximum")
-            m_lLayersOption = DetailFrameProperties.GetProperty("LayersOption")
-            pFENDEVEXPropertySet2 = DetailFrameProperties.GetProperty("SelectedLayers") 'PropertySet in case of dynamic layers option changes
+            m_sDataFrameName = m_pDetailFrameProperties.GetProperty("DataFrameName")
+            m_sLayerName = m_pDetailFrameProperties.GetProperty("LayerName")
+            m_lSelectionOption = m_pDetailFrameProperties.GetProperty("SelectionOption")
+            m_dDetailHeight = m_pDetailFrameProperties.GetProperty("DetailHeight")
+            m_dDetailWidth = m_pDetailFrameProperties.GetProperty("DetailWidth")
+            m_dDetailMarginTop = m_pDetailFrameProperties.GetProperty("DetailMarginTop")
+            m_dDetailMarginBottom = m_pDetailFrameProperties.GetProperty("DetailMarginBottom")
+            m_dDetailMarginLeft = m_pDetailFrameProperties.GetProperty("DetailMarginLeft")
+            m_dDetailMarginRight = m_pDetailFrameProperties.GetProperty("DetailMarginRight")
+            m_lScaleOption = m_pDetailFrameProperties.GetProperty("ScaleOption")
+            m_sScaleMarginType = m_pDetailFrameProperties.GetProperty("ScaleMarginType")
+            m_dScaleMarginDistance = m_pDetailFrameProperties.GetProperty("ScaleMarginDistance")
+            m_dScaleFixedScale = m_pDetailFrameProperties.GetProperty("ScaleFixedScale")
+            m_dScaleRounding = m_pDetailFrameProperties.GetProperty("ScaleRounding")
+            m_dScaleMinimum = m_pDetailFrameProperties.GetProperty("ScaleMinimum")
+            m_dScaleMaximum = m_pDetailFrameProperties.GetProperty("ScaleMaximum")
+            m_lLayersOption = m_pDetailFrameProperties.GetProperty("LayersOption")
+            pSelectedLayers = m_pDetailFrameProperties.GetProperty("SelectedLayers") 'PropertySet in case of dynamic layers option changes
             pObjectCopy = New ObjectCopy 'Copy Function
             ' ObjectCopy makes an independent copy, so visibility edits and the element's
             ' stored set never affect each other.
-            m_pSelectedLayers = pObjectCopy.Copy(pFENDEVEXPropertySet2) 'Create new propertySet
-            m_bTurnOnLayers = DetailFrameProperties.GetProperty("TurnOnLayers")
-            m_iNewLayerOption = DetailFrameProperties.GetProperty("NewLayerOption")
-            m_bAddTitle = DetailFrameProperties.GetProperty("AddTitle")
-            m_sTitleExpression = DetailFrameProperties.GetProperty("TitleExpression")
-            m_pTitleFontSymbol = DetailFrameProperties.GetProperty("TitleFontSymbol")
-            m_lTitlePositionOption = DetailFrameProperties.GetProperty("TitlePositionOption")
-            m_dTitleOffset = DetailFrameProperties.GetProperty("TitleOffset")
-            m_dTitleRotation = DetailFrameProperties.GetProperty("TitleRotation")
-            m_lDetailOrderOption = DetailFrameProperties.GetProperty("DetailOrderOption")
-            m_bDetailOrderAcrossFirst = DetailFrameProperties.GetProperty("DetailOrderAcrossFirst")
-            m_bAllowFrameExpansion = DetailFrameProperties.GetProperty("AllowFrameExpansion")
+            m_pSelectedLayers = pObjectCopy.Copy(pSelectedLayers) 'Create new propertySet
+            m_bTurnOnLayers = m_pDetailFrameProperties.GetProperty("TurnOnLayers")
+            m_iNewLayerOption = m_pDetailFrameProperties.GetProperty("NewLayerOption")
+            m_bAddTitle = m_pDetailFrameProperties.GetProperty("AddTitle")
+            m_sTitleExpression = m_pDetailFrameProperties.GetProperty("TitleExpression")
+            m_pTitleFontSymbol = m_pDetailFrameProperties.GetProperty("TitleFontSymbol")
+            m_lTitlePositionOption = m_pDetailFrameProperties.GetProperty("TitlePositionOption")
+            m_dTitleOffset = m_pDetailFrameProperties.GetProperty("TitleOffset")
+            m_dTitleRotation = m_pDetailFrameProperties.GetProperty("TitleRotation")
+            m_lDetailOrderOption = m_pDetailFrameProperties.GetProperty("DetailOrderOption")
+            m_bDetailOrderAcrossFirst = m_pDetailFrameProperties.GetProperty("DetailOrderAcrossFirst")
+            m_bAllowFrameExpansion = m_pDetailFrameProperties.GetProperty("AllowFrameExpansion")
             ' This stored value is replaced at the end of the method by a live check of the
             ' current document.
-            m_bCanDrawDetailFrame = DetailFrameProperties.GetProperty("CanDrawDetailFrame")
-            Dim iVerion As Integer 'Version of the Detail Frame properties.
-            iVerion = DetailFrameProperties.GetProperty("Version")
-            Select Case iVerion
+            m_bCanDrawDetailFrame = m_pDetailFrameProperties.GetProperty("CanDrawDetailFrame")
+            Dim iVersion As Integer 'Version of the Detail Frame properties.
+            iVersion = m_pDetailFrameProperties.GetProperty("Version")
+            Select Case iVersion
                 Case 1
                     'Do nothing yet
                 Case Is >= 2
@@ -382,12 +381,8 @@ Public Class LorleDexManager
 
     Public Sub AddDetailFrameProperties(ByRef GroupElement As ESRI.ArcGIS.Carto.IGroupElement, ByRef DetailFrameProperties As IPropertySet)
 
-        Dim vProperty As Object
-        vProperty = SetDetailFrameProperties(GroupElement, DetailFrameProperties)
-
-        ' The result is treated as a Boolean. False, or any value that converts to False,
-        ' raises to the caller.
-        If Not vProperty Then
+        ' A False result raises to the caller.
+        If Not SetDetailFrameProperties(GroupElement, DetailFrameProperties) Then
             Err.Raise(vbObjectError + 513, _
                 "LorleDexManager.AddDetailFrameProperties", _
                 "Error attempting to set Detail Frame properties.")
@@ -415,7 +410,6 @@ Public Class LorleDexManager
 
         'Get current application
         Dim pAppRef As Object
-        Dim pAppObj As System.Type
         pAppRef = CreateObject("esriFramework.AppRef")
         Dim pApplication As IApplication
         pApplication = pAppRef
@@ -442,9 +436,9 @@ Public Class LorleDexManager
         'Setup MapSeries AND Create pPageIndexShape
         Dim pMapSeries As New FENDEVEXMapSeriesManager
         Dim pMapSeriesFeature As IFeature
-        Dim pKeyManger As New FENDEVEXSeriesKeyManager
-        Dim pLocatorManger As New FENDEVEXSeriesLocatorManager
-        Dim pThematicManger As New FENDEVEXThematicSeriesManager
+        Dim pKeyManager As New FENDEVEXSeriesKeyManager
+        Dim pLocatorManager As New FENDEVEXSeriesLocatorManager
+        Dim pThematicManager As New FENDEVEXThematicSeriesManager
         ' Options 2 and 3 take their search shape from the map series page feature, but only
         ' when the data frame checked as a drawable map series. Options 0 and 1 use the data
         ' frame's own footprint on the page, converted to map units.
@@ -683,7 +677,7 @@ DoNothing:
         Dim pLocations As Collection
         ' Locations depend only on the sizing values saved by CheckDetailSizing, not on the
         ' features found.
-        pLocations = AvaialbleDetailMapLocations()
+        pLocations = AvailableDetailMapLocations()
 
         'Check if locations returned
         If pLocations Is Nothing Then
@@ -713,9 +707,9 @@ DoNothing:
                 pDetailParentLayer = pCopy.Copy(m_pDataFrame) 'Copy pDataFrame
 
                 '_____ Step2 - REMOVE KEY, LOCATOR, THEMATIC AND MAP SERIES PROPERTIES
-                If pKeyManger.IsSeriesKeyFrame(pDetailParentLayer) Then pKeyManger.RemoveKeyProperties(pDetailParentLayer)
-                If pLocatorManger.IsSeriesLocatorFrame(pDetailParentLayer) Then pLocatorManger.RemoveLocatorProperties(pDetailParentLayer)
-                If pThematicManger.IsThematicSeriesFrame(pDetailParentLayer) Then pThematicManger.RemoveSeriesProperties(pDetailParentLayer)
+                If pKeyManager.IsSeriesKeyFrame(pDetailParentLayer) Then pKeyManager.RemoveKeyProperties(pDetailParentLayer)
+                If pLocatorManager.IsSeriesLocatorFrame(pDetailParentLayer) Then pLocatorManager.RemoveLocatorProperties(pDetailParentLayer)
+                If pThematicManager.IsThematicSeriesFrame(pDetailParentLayer) Then pThematicManager.RemoveSeriesProperties(pDetailParentLayer)
                 ' Stripping series properties from the copy keeps it from acting as a key,
                 ' locator, thematic or map series frame.
                 If m_pMapSeriesManager.IsMapSeriesFrame(pDetailParentLayer) Then m_pMapSeriesManager.RemoveSeriesProperties(pDetailParentLayer)
@@ -724,7 +718,7 @@ DoNothing:
                 If m_lLayersOption = 1 Then SetLayersVisibility(pDetailParentLayer)
 
                 '_____ STEP 6 - REMOVE ALL NOT VISIBLE LAYERS AND GROUPLAYERS FROM NEW MAPFRAME
-                RemoveUnecessaryLayers(pDetailParentLayer)
+                RemoveUnnecessaryLayers(pDetailParentLayer)
 
                 '____STEP 7 - Turn off index grids if available != -1
                 Dim lParentIndexID As Integer
@@ -760,9 +754,9 @@ DoNothing:
 
                 '____ STEP 2 - REMOVE UNIQUE SERIES PROPERTIES.
                 'REMOVE KEY, LOCATOR, THEMATIC AND MAP SERIES PROPERTIES
-                If pKeyManger.IsSeriesKeyFrame(pNewMapFrame) Then pKeyManger.RemoveKeyProperties(pNewMapFrame)
-                If pLocatorManger.IsSeriesLocatorFrame(pNewMapFrame) Then pLocatorManger.RemoveLocatorProperties(pNewMapFrame)
-                If pThematicManger.IsThematicSeriesFrame(pNewMapFrame) Then pThematicManger.RemoveSeriesProperties(pNewMapFrame)
+                If pKeyManager.IsSeriesKeyFrame(pNewMapFrame) Then pKeyManager.RemoveKeyProperties(pNewMapFrame)
+                If pLocatorManager.IsSeriesLocatorFrame(pNewMapFrame) Then pLocatorManager.RemoveLocatorProperties(pNewMapFrame)
+                If pThematicManager.IsThematicSeriesFrame(pNewMapFrame) Then pThematicManager.RemoveSeriesProperties(pNewMapFrame)
                 If m_pMapSeriesManager.IsMapSeriesFrame(pNewMapFrame) Then m_pMapSeriesManager.RemoveSeriesProperties(pNewMapFrame)
 
                 '_____ STEP 3 - Set pNewMapFrame name
@@ -889,7 +883,7 @@ DoNothing:
 
                 '_____ Add Title if m_bAddTitle option is true
                 If m_bAddTitle Then
-                    Dim pTitleFrameTExtElement As ITextElement
+                    Dim pTitleFrameTextElement As ITextElement
                     Dim pTitleFrameElement As IElement, pTitleFramePElement As IElementProperties
                     Dim pTitleFrameTransform2d As ITransform2D
                     Dim pTitleFramePoint As IPoint
@@ -897,10 +891,10 @@ DoNothing:
                     ' Titles use the same Detail n key. They exist only when AddTitle was on
                     ' during the query, which is the same flag tested here.
                     sExpressionValue = pAttributeCollection("Detail" & CStr(lDetailFrameIterator))
-                    pTitleFrameTExtElement = New TextElement 'Create Text Element
-                    pTitleFrameTExtElement.Symbol = m_pTmpTitleFontSymbol 'Set Font Symbol (Temp so object is not changed)
-                    pTitleFrameTExtElement.Text = sExpressionValue
-                    pTitleFrameElement = pTitleFrameTExtElement
+                    pTitleFrameTextElement = New TextElement 'Create Text Element
+                    pTitleFrameTextElement.Symbol = m_pTmpTitleFontSymbol 'Set Font Symbol (Temp so object is not changed)
+                    pTitleFrameTextElement.Text = sExpressionValue
+                    pTitleFrameElement = pTitleFrameTextElement
                     pTitleFramePoint = New PointClass
                     ' The factor is pi / 180. Example: 90 degrees becomes about 1.5708
                     ' radians.
@@ -922,7 +916,7 @@ DoNothing:
                         pTitleFramePoint.X = pLocationEnvelope.LowerLeft.X + (pLocationEnvelope.Width / 2)
                         pTitleFramePoint.Y = pLocationEnvelope.UpperLeft.Y
                         pTitleFrameElement.Geometry = pTitleFramePoint 'Use point representing text element locator
-                        pTitleFrameTransform2d = pTitleFrameTExtElement
+                        pTitleFrameTransform2d = pTitleFrameTextElement
                         pTitleFrameTransform2d.Rotate(pTitleFramePoint, dDetailTitlePointRotation)
                         ' The anchor starts on the cell's top edge and moves up by the offset
                         ' minus the top margin, so the offset is measured from the map frame's
@@ -934,7 +928,7 @@ DoNothing:
                         pTitleFramePoint.X = pLocationEnvelope.LowerLeft.X + (pLocationEnvelope.Width / 2)
                         pTitleFramePoint.Y = pLocationEnvelope.LowerLeft.Y
                         pTitleFrameElement.Geometry = pTitleFramePoint 'Use point representing text element locator
-                        pTitleFrameTransform2d = pTitleFrameTExtElement
+                        pTitleFrameTransform2d = pTitleFrameTextElement
                         pTitleFrameTransform2d.Rotate(pTitleFramePoint, dDetailTitlePointRotation)
                         ' This mirrors the top case downward. The offset is measured from the
                         ' map frame's bottom edge, which sits one bottom margin above the
@@ -945,7 +939,7 @@ DoNothing:
                         pTitleFramePoint.X = pLocationEnvelope.LowerLeft.X
                         pTitleFramePoint.Y = pLocationEnvelope.LowerLeft.Y + (pLocationEnvelope.Height / 2)
                         pTitleFrameElement.Geometry = pTitleFramePoint 'Use point representing text element locator
-                        pTitleFrameTransform2d = pTitleFrameTExtElement
+                        pTitleFrameTransform2d = pTitleFrameTextElement
                         pTitleFrameTransform2d.Rotate(pTitleFramePoint, dDetailTitlePointRotation)
                         ' The offset is measured leftward from the map frame's left edge,
                         ' which sits one left margin inside the cell.
@@ -955,7 +949,7 @@ DoNothing:
                         pTitleFramePoint.X = pLocationEnvelope.LowerRight.X
                         pTitleFramePoint.Y = pLocationEnvelope.LowerLeft.Y + (pLocationEnvelope.Height / 2)
                         pTitleFrameElement.Geometry = pTitleFramePoint 'Use point representing text element locator
-                        pTitleFrameTransform2d = pTitleFrameTExtElement
+                        pTitleFrameTransform2d = pTitleFrameTextElement
                         pTitleFrameTransform2d.Rotate(pTitleFramePoint, dDetailTitlePointRotation)
                         ' The offset is measured rightward from the cell's right edge less the
                         ' right margin. The map frame has only DetailWidth plus the left
@@ -963,8 +957,8 @@ DoNothing:
                         ' edge only when both margins are equal.
                         pTitleFrameTransform2d.Move(m_dTitleOffset - m_dDetailMarginRight, 0) 'Adjusts outside(inside extent based offset)
                     End If
-                    pPageLayoutGraphicsContainer.AddElement(pTitleFrameTExtElement, 0)
-                    pPageLayoutGraphicsContainer.MoveElementToGroup(pTitleFrameTExtElement, m_pDetailFrame)
+                    pPageLayoutGraphicsContainer.AddElement(pTitleFrameTextElement, 0)
+                    pPageLayoutGraphicsContainer.MoveElementToGroup(pTitleFrameTextElement, m_pDetailFrame)
                 End If
             Next lDetailFrameIterator
             pDetailParentLayer = Nothing
@@ -982,7 +976,6 @@ DoNothing:
 
         'Prevent unneeded memory usage
         pAppRef = Nothing
-        pAppObj = Nothing
         pApplication = Nothing
 
         'Run garbage collection
@@ -1001,9 +994,9 @@ ErrorHandler:
 
     End Sub
 
-    ' ******* Private Method AvaialbleDetailMapLocations Implementation *******
+    ' ******* Private Method AvailableDetailMapLocations Implementation *******
 
-    Private Function AvaialbleDetailMapLocations() As Collection
+    Private Function AvailableDetailMapLocations() As Collection
 
         'The function returns a collection of the new starting positions of detail maps.
         'If Nothing ~ check that detail frame is big enough.
@@ -1016,19 +1009,19 @@ ErrorHandler:
         'm_bDetailOrderAcrossFirst
 
         Dim pWorkingCol As New Collection 'Declare and instantiate Collection
-        Dim dDetailFrameWidth As Double, dDeailFrameHeight As Double
+        Dim dDetailFrameWidth As Double, dDetailFrameHeight As Double
 
         ' One cell is a detail map plus its four margins. The grid is built from these cells,
         ' not from bare detail sizes.
         dDetailFrameWidth = m_dDetailWidth + m_dDetailMarginLeft + m_dDetailMarginRight
-        dDeailFrameHeight = m_dDetailHeight + m_dDetailMarginTop + m_dDetailMarginBottom
+        dDetailFrameHeight = m_dDetailHeight + m_dDetailMarginTop + m_dDetailMarginBottom
 
         Dim lMaxRows As Integer, lMaxColumns As Integer
         Dim dTransposePageX As Double, dTransposePageY As Double
         Dim pTransposePageY As Double, pTransposePageX As Double
         ' Int floors the ratio. Example: a 5 high frame with 2 high cells gives 2 rows, and a
         ' 7.5 wide frame with 2.5 wide cells gives 3 columns, for 6 locations.
-        lMaxRows = Int(m_dFrameHeight / dDeailFrameHeight)
+        lMaxRows = Int(m_dFrameHeight / dDetailFrameHeight)
         lMaxColumns = Int(m_dFrameWidth / dDetailFrameWidth)
 
         Dim pClone As IClone
@@ -1038,7 +1031,7 @@ ErrorHandler:
         ' A frame too small for a single cell, or one never sized, gives Nothing. DrawPage
         ' then draws no details but still turns draft mode off.
         If lMaxRows <= 0 Or lMaxColumns <= 0 Then
-            AvaialbleDetailMapLocations = Nothing
+            AvailableDetailMapLocations = Nothing
             Exit Function
         End If
 
@@ -1064,30 +1057,30 @@ ErrorHandler:
                         pTransposePageX = dTransposePageX + ((lColumnIterator - 1) * dDetailFrameWidth)
                         ' Envelopes are placed by their lower-left corner. When filling from
                         ' the top, row 1 therefore starts one cell height below the frame top.
-                        pTransposePageY = dTransposePageY - (lRowIterator * dDeailFrameHeight)
+                        pTransposePageY = dTransposePageY - (lRowIterator * dDetailFrameHeight)
                     ElseIf m_lDetailOrderOption = 1 Then
                         dTransposePageX = m_pDetailFrameEnvelope.UpperRight.X
                         dTransposePageY = m_pDetailFrameEnvelope.UpperRight.Y
                         ' When filling from the right, column 1 starts one cell width left of
                         ' the frame's right edge.
                         pTransposePageX = dTransposePageX - (lColumnIterator * dDetailFrameWidth)
-                        pTransposePageY = dTransposePageY - (lRowIterator * dDeailFrameHeight)
+                        pTransposePageY = dTransposePageY - (lRowIterator * dDetailFrameHeight)
                     ElseIf m_lDetailOrderOption = 2 Then
                         dTransposePageX = m_pDetailFrameEnvelope.LowerLeft.X
                         dTransposePageY = m_pDetailFrameEnvelope.LowerLeft.Y
                         pTransposePageX = dTransposePageX + ((lColumnIterator - 1) * dDetailFrameWidth)
                         ' When filling from the bottom, row 1 sits on the frame's lower edge,
                         ' so the offset uses row minus 1.
-                        pTransposePageY = dTransposePageY + ((lRowIterator - 1) * dDeailFrameHeight)
+                        pTransposePageY = dTransposePageY + ((lRowIterator - 1) * dDetailFrameHeight)
                     ElseIf m_lDetailOrderOption = 3 Then
                         dTransposePageX = m_pDetailFrameEnvelope.LowerRight.X
                         dTransposePageY = m_pDetailFrameEnvelope.LowerRight.Y
                         pTransposePageX = dTransposePageX - (lColumnIterator * dDetailFrameWidth)
-                        pTransposePageY = dTransposePageY + ((lRowIterator - 1) * dDeailFrameHeight)
+                        pTransposePageY = dTransposePageY + ((lRowIterator - 1) * dDetailFrameHeight)
                     End If
 
                     pEnv = New Envelope
-                    pEnv.PutCoords(0, 0, dDetailFrameWidth, dDeailFrameHeight)
+                    pEnv.PutCoords(0, 0, dDetailFrameWidth, dDetailFrameHeight)
                     pTransform2D = pEnv
                     pTransform2D.Move(pTransposePageX, pTransposePageY)
                     pClone = pEnv
@@ -1108,26 +1101,26 @@ ErrorHandler:
                         dTransposePageX = m_pDetailFrameEnvelope.UpperLeft.X
                         dTransposePageY = m_pDetailFrameEnvelope.UpperLeft.Y
                         pTransposePageX = dTransposePageX + ((lColumnIterator - 1) * dDetailFrameWidth)
-                        pTransposePageY = dTransposePageY - (lRowIterator * dDeailFrameHeight)
+                        pTransposePageY = dTransposePageY - (lRowIterator * dDetailFrameHeight)
                     ElseIf m_lDetailOrderOption = 1 Then
                         dTransposePageX = m_pDetailFrameEnvelope.UpperRight.X
                         dTransposePageY = m_pDetailFrameEnvelope.UpperRight.Y
                         pTransposePageX = dTransposePageX - (lColumnIterator * dDetailFrameWidth)
-                        pTransposePageY = dTransposePageY - (lRowIterator * dDeailFrameHeight)
+                        pTransposePageY = dTransposePageY - (lRowIterator * dDetailFrameHeight)
                     ElseIf m_lDetailOrderOption = 2 Then
                         dTransposePageX = m_pDetailFrameEnvelope.LowerLeft.X
                         dTransposePageY = m_pDetailFrameEnvelope.LowerLeft.Y
                         pTransposePageX = dTransposePageX + ((lColumnIterator - 1) * dDetailFrameWidth)
-                        pTransposePageY = dTransposePageY + ((lRowIterator - 1) * dDeailFrameHeight)
+                        pTransposePageY = dTransposePageY + ((lRowIterator - 1) * dDetailFrameHeight)
                     ElseIf m_lDetailOrderOption = 3 Then
                         dTransposePageX = m_pDetailFrameEnvelope.LowerRight.X
                         dTransposePageY = m_pDetailFrameEnvelope.LowerRight.Y
                         pTransposePageX = dTransposePageX - (lColumnIterator * dDetailFrameWidth)
-                        pTransposePageY = dTransposePageY + ((lRowIterator - 1) * dDeailFrameHeight)
+                        pTransposePageY = dTransposePageY + ((lRowIterator - 1) * dDetailFrameHeight)
                     End If
 
                     pEnv = New Envelope
-                    pEnv.PutCoords(0, 0, dDetailFrameWidth, dDeailFrameHeight)
+                    pEnv.PutCoords(0, 0, dDetailFrameWidth, dDetailFrameHeight)
                     pTransform2D = pEnv
                     pTransform2D.Move(pTransposePageX, pTransposePageY)
                     pClone = pEnv
@@ -1137,7 +1130,7 @@ ErrorHandler:
         End If
 
         'Set return variable
-        AvaialbleDetailMapLocations = pWorkingCol
+        AvailableDetailMapLocations = pWorkingCol
 
     End Function
 
@@ -1151,9 +1144,9 @@ ErrorHandler:
         Dim pElement As IElement
         Dim iIterElement As Object
         Dim pElementProperties As IElementProperties
-        Dim pFendevexPS1 As IPropertySet
-        Dim pFendevexPS2 As IPropertySet
-        Dim pFendevexPS3 As IPropertySet
+        Dim pCustomProperties As IPropertySet
+        Dim pSelriNexProperties As IPropertySet
+        Dim pDetailFrameProperties As IPropertySet
 
         If Not HasDetailFrameProperties(DetailFrame) Then
             ' A missing property set returns False without touching any stored value.
@@ -1163,14 +1156,14 @@ ErrorHandler:
         'Capture DetailFrame's
         pElement = DetailFrame
         pElementProperties = pElement
-        pFendevexPS1 = pElementProperties.CustomProperty
-        pFendevexPS2 = pFendevexPS1.GetProperty("SelriNexProperties")
-        pFendevexPS3 = pFendevexPS2.GetProperty("DetailFrameProperties")
+        pCustomProperties = pElementProperties.CustomProperty
+        pSelriNexProperties = pCustomProperties.GetProperty("SelriNexProperties")
+        pDetailFrameProperties = pSelriNexProperties.GetProperty("DetailFrameProperties")
         ' Only the bare detail width and height are compared with the frame. Margins are left
         ' out, so a frame that passes here can still yield no locations once margins are
         ' added.
-        dDetailFrameHeight = pFendevexPS3.GetProperty("DetailHeight")
-        dDetailFrameWidth = pFendevexPS3.GetProperty("DetailWidth")
+        dDetailFrameHeight = pDetailFrameProperties.GetProperty("DetailHeight")
+        dDetailFrameWidth = pDetailFrameProperties.GetProperty("DetailWidth")
 
         'Get Frame Element Box Size
         For iIterElement = 0 To DetailFrame.ElementCount - 1
@@ -1220,13 +1213,12 @@ ErrorHandler:
         Dim pFeatureLayer As IFeatureLayer
         Dim pElement As IElement
         Dim pElementProperties As IElementProperties
-        Dim pFendevexPS1 As IPropertySet
-        Dim pFendevexPS2 As IPropertySet
-        Dim pFendevexPS3 As IPropertySet
+        Dim pCustomProperties As IPropertySet
+        Dim pSelriNexProperties As IPropertySet
+        Dim pDetailFrameProperties As IPropertySet
 
         'Get current application
         Dim pAppRef As Object
-        Dim pAppObj As System.Type
         pAppRef = CreateObject("esriFramework.AppRef")
         Dim pApplication As IApplication
         pApplication = pAppRef
@@ -1240,16 +1232,16 @@ ErrorHandler:
         'Key Detail PropertySet off of given group element
         pElement = DetailFrame
         pElementProperties = pElement
-        pFendevexPS1 = pElementProperties.CustomProperty
-        pFendevexPS2 = pFendevexPS1.GetProperty("SelriNexProperties")
-        pFendevexPS3 = pFendevexPS2.GetProperty("DetailFrameProperties")
+        pCustomProperties = pElementProperties.CustomProperty
+        pSelriNexProperties = pCustomProperties.GetProperty("SelriNexProperties")
+        pDetailFrameProperties = pSelriNexProperties.GetProperty("DetailFrameProperties")
 
         'Get Data Frame and Feature Layer
-        sDFID = pFendevexPS3.GetProperty("DataFrameName")
-        sLayerID = pFendevexPS3.GetProperty("LayerName")
+        sDFID = pDetailFrameProperties.GetProperty("DataFrameName")
+        sLayerID = pDetailFrameProperties.GetProperty("LayerName")
 
         'Get detail selection option
-        i = pFendevexPS3.GetProperty("SelectionOption")
+        i = pDetailFrameProperties.GetProperty("SelectionOption")
 
         'Check whether Data Frame exists
         bValidDF = False
@@ -1546,7 +1538,7 @@ ErrorHandler:
         Dim pDFCentPoint As IPoint
         Dim pPageCentPoint As IPoint
         Dim pDFView As IActiveView
-        Dim pCurrentDetailEnvelop As IEnvelope
+        Dim pCurrentDetailEnvelope As IEnvelope
         Dim pDetailMap As IMap
         Dim pTrans As ITransform2D
 
@@ -1556,25 +1548,25 @@ ErrorHandler:
         center = pNewPolyPoint.Centroid
         pDetailMap = pMapFrame.Map
         pDFView = pDetailMap
-        pCurrentDetailEnvelop = pDFView.Extent
+        pCurrentDetailEnvelope = pDFView.Extent
         pDFCentPoint = New PointClass
         pPageCentPoint = New PointClass
 
         'Get center point of data frame, and for index grids the center of the index page
         If IsIndexGrid Then
-            pDFCentPoint.X = (pCurrentDetailEnvelop.LowerLeft.X + pCurrentDetailEnvelop.UpperRight.X) / 2
-            pDFCentPoint.Y = (pCurrentDetailEnvelop.LowerLeft.Y + pCurrentDetailEnvelop.UpperRight.Y) / 2
+            pDFCentPoint.X = (pCurrentDetailEnvelope.LowerLeft.X + pCurrentDetailEnvelope.UpperRight.X) / 2
+            pDFCentPoint.Y = (pCurrentDetailEnvelope.LowerLeft.Y + pCurrentDetailEnvelope.UpperRight.Y) / 2
             ' Columns count from the left and rows from the top, with each page center half a
             ' cell in. Example: Col 0 of 2 sits at 0.25 of the width. Row 0 of 2 sits at 0.75
             ' of the height above the bottom.
-            pPageCentPoint.X = pCurrentDetailEnvelop.LowerLeft.X + (((pCurrentDetailEnvelop.UpperRight.X - pCurrentDetailEnvelop.LowerLeft.X)) * ((Col + 0.5) / ColCount))
-            pPageCentPoint.Y = pCurrentDetailEnvelop.LowerLeft.Y + (((pCurrentDetailEnvelop.UpperRight.Y - pCurrentDetailEnvelop.LowerLeft.Y) * (((RowCount - Row) - 0.5) / RowCount)))
+            pPageCentPoint.X = pCurrentDetailEnvelope.LowerLeft.X + (((pCurrentDetailEnvelope.UpperRight.X - pCurrentDetailEnvelope.LowerLeft.X)) * ((Col + 0.5) / ColCount))
+            pPageCentPoint.Y = pCurrentDetailEnvelope.LowerLeft.Y + (((pCurrentDetailEnvelope.UpperRight.Y - pCurrentDetailEnvelope.LowerLeft.Y) * (((RowCount - Row) - 0.5) / RowCount)))
         Else 'if just a mapseries
-            pPageCentPoint.X = (pCurrentDetailEnvelop.LowerLeft.X + pCurrentDetailEnvelop.UpperRight.X) / 2
-            pPageCentPoint.Y = (pCurrentDetailEnvelop.LowerLeft.Y + pCurrentDetailEnvelop.UpperRight.Y) / 2
+            pPageCentPoint.X = (pCurrentDetailEnvelope.LowerLeft.X + pCurrentDetailEnvelope.UpperRight.X) / 2
+            pPageCentPoint.Y = (pCurrentDetailEnvelope.LowerLeft.Y + pCurrentDetailEnvelope.UpperRight.Y) / 2
             'Get Rotated Page Point
-            pDFCentPoint.X = (pCurrentDetailEnvelop.LowerLeft.X + pCurrentDetailEnvelop.UpperRight.X) / 2
-            pDFCentPoint.Y = (pCurrentDetailEnvelop.LowerLeft.Y + pCurrentDetailEnvelop.UpperRight.Y) / 2
+            pDFCentPoint.X = (pCurrentDetailEnvelope.LowerLeft.X + pCurrentDetailEnvelope.UpperRight.X) / 2
+            pDFCentPoint.Y = (pCurrentDetailEnvelope.LowerLeft.Y + pCurrentDetailEnvelope.UpperRight.Y) / 2
         End If
         RotAngle = Deg2Rad(pDFView.ScreenDisplay.DisplayTransformation.Rotation) 'Capture the distance to rotate the page by
 
@@ -1614,10 +1606,10 @@ ErrorHandler:
     End Function
 
     Public Function Deg2Rad(ByRef dDeg As Double) As Double
-        Dim RadOfichi As Double
+        Dim dPi As Double
         ' Atan(1) is pi / 4, so this is pi. Example: 90 degrees gives pi / 2.
-        RadOfichi = Math.Atan(1) * 4
-        Deg2Rad = (dDeg / 180) * RadOfichi
+        dPi = Math.Atan(1) * 4
+        Deg2Rad = (dDeg / 180) * dPi
 
     End Function
 
@@ -1715,13 +1707,13 @@ ErrorHandler:
         'Last Modified 4/23/2003
 
         Dim pTmp As ILayer, pPS As IPropertySet
-        Dim m_iNewLayerOpt As Short, bVisiblePresistLayers As Boolean
+        Dim iNewLayerOpt As Short, bVisiblePersistLayers As Boolean
         Dim i As Object
 
         'Determine visibility of layers
         pPS = m_pSelectedLayers
         '(m_iNewLayerOption = esriOptTurnOn, esriOptTurnOff, esriOptPersist)
-        m_iNewLayerOpt = m_iNewLayerOption
+        iNewLayerOpt = m_iNewLayerOption
 
         ' 1 turns layers without a saved setting off, 2 turns them on, and 0 leaves them
         ' unchanged.
@@ -1731,22 +1723,22 @@ ErrorHandler:
                 Dim sID As String
                 sID = GetUniqueLayerID(pTmp)
                 If Len(sID) = 0 Then
-                    If m_iNewLayerOpt = 1 Then
+                    If iNewLayerOpt = 1 Then
                         If pTmp.Visible = True Then pTmp.Visible = False
-                    ElseIf m_iNewLayerOpt = 2 Then
+                    ElseIf iNewLayerOpt = 2 Then
                         If pTmp.Visible = False Then pTmp.Visible = True
                     End If
                 Else
                     ' A layer with a saved setting takes the saved visibility. Layers without
                     ' an ID, or missing from the set, follow the new-layer rule.
-                    bVisiblePresistLayers = ExistsInProperties(pPS, sID, True)
-                    If bVisiblePresistLayers Then
+                    bVisiblePersistLayers = ExistsInProperties(pPS, sID, True)
+                    If bVisiblePersistLayers Then
                         If pTmp.Visible <> pPS.GetProperty(sID) Then pTmp.Visible = pPS.GetProperty(sID)
                     Else
                         'If Not in property set use current new layer option rule.
-                        If m_iNewLayerOpt = 1 Then
+                        If iNewLayerOpt = 1 Then
                             If pTmp.Visible = True Then pTmp.Visible = False
-                        ElseIf m_iNewLayerOpt = 2 Then
+                        ElseIf iNewLayerOpt = 2 Then
                             If pTmp.Visible = False Then pTmp.Visible = True
                         End If
                     End If
@@ -1756,7 +1748,7 @@ ErrorHandler:
                 'Perform recursive function for Group Layers
                 If TypeOf pTmp Is IGroupLayer Then
                     ' Sublayers are processed whatever their group's own visibility is.
-                    SetGroupLayersVisibility(pTmp, pPS, m_iNewLayerOpt)
+                    SetGroupLayersVisibility(pTmp, pPS, iNewLayerOpt)
                 End If
 
             Next i
@@ -1808,7 +1800,7 @@ ErrorHandler:
 
     End Sub
 
-    Private Sub RemoveUnecessaryLayers(ByRef pMapframe As IMapFrame)
+    Private Sub RemoveUnnecessaryLayers(ByRef pMapframe As IMapFrame)
 
         'Last Modified 4/23/2003
         'Code Pulled From Station And Modified slightly To fit Needs Of Mapside Function
@@ -1831,7 +1823,7 @@ ErrorHandler:
                 End If
 
                 'If grouplayer do recursive function
-                If TypeOf pTmp Is IGroupLayer Then Call RemoveUnecessaryGroupLayers(pTmp, pMap) 'VIEWS THE GROUPLAYER
+                If TypeOf pTmp Is IGroupLayer Then Call RemoveUnnecessaryGroupLayers(pTmp, pMap) 'VIEWS THE GROUPLAYER
             Next i
         End With
         'Removes marked layers
@@ -1842,7 +1834,7 @@ ErrorHandler:
 
     End Sub
 
-    Private Sub RemoveUnecessaryGroupLayers(ByRef pLayer As ILayer, ByVal pMap As IMap)
+    Private Sub RemoveUnnecessaryGroupLayers(ByRef pLayer As ILayer, ByVal pMap As IMap)
 
         'Last Modified 4/23/2003
         'Code Pulled From Station And Modified slightly To fit Needs Of Mapside Function
@@ -1863,7 +1855,7 @@ ErrorHandler:
                 End If
 
                 If TypeOf TempGroupLayer Is IGroupLayer Then
-                    Call RemoveUnecessaryGroupLayers(TempGroupLayer, pMap)
+                    Call RemoveUnnecessaryGroupLayers(TempGroupLayer, pMap)
                 End If
             Next i
         End With
