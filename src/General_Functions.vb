@@ -30,7 +30,7 @@ Partial Module General_Functions
 
         ' AppRef resolves to the running ArcMap application.
         objApp = New AppRef
-        pApp = CType(objApp, IApplication)
+        pApp = objApp
         If ClearStatusBar Then
             pApp.StatusBar.Message(0) = ""
             pApp.StatusBar.ProgressAnimation.Stop()
@@ -74,7 +74,7 @@ Partial Module General_Functions
         pad = 0
 
         Try
-            If hDC <> CType(0, IntPtr) Then
+            If hDC <> IntPtr.Zero Then
                 'create the envelope to draw the geometry into
                 Dim pEnv As IEnvelope
                 pEnv = New Envelope
