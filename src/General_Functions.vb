@@ -47,9 +47,9 @@ Partial Module General_Functions
 
         'show hourglass
         If HourGlass Then
-            Dim pMxApp As IMouseCursor
-            pMxApp = New MouseCursorClass()
-            pMxApp.SetCursor(2)
+            Dim pMouseCursor As IMouseCursor
+            pMouseCursor = New MouseCursorClass()
+            pMouseCursor.SetCursor(2)
         End If
     End Sub
 
